@@ -1,0 +1,130 @@
+Partial Class FastLookup
+    Inherits System.Windows.Forms.Form
+
+#Region " Windows Form Designer generated code "
+
+    'This method is required for Windows Form Designer support.
+    'Do not change the method contents inside the source code editor. The Forms designer might
+    'not be able to load this method if it was changed manually.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FastLookup))
+        Me.lblLookup = New System.Windows.Forms.Label
+        Me.txtSearch = New System.Windows.Forms.TextBox
+        Me.btnBack = New System.Windows.Forms.Button
+        Me.cboSortBy = New System.Windows.Forms.ComboBox
+        Me.picSortOrderDesc = New System.Windows.Forms.PictureBox
+        Me.picSortOrderAsc = New System.Windows.Forms.PictureBox
+        Me.iplSIP = New Microsoft.WindowsCE.Forms.InputPanel
+        Me.grdLookup = New System.Windows.Forms.DataGrid
+        Me.mnuMain = New System.Windows.Forms.MainMenu
+        Me.mnuEdit = New System.Windows.Forms.MenuItem
+        Me.mnuOptions = New System.Windows.Forms.MenuItem
+        Me.mnuAbout = New System.Windows.Forms.MenuItem
+        Me.lblSortBy = New System.Windows.Forms.Label
+        '
+        'lblLookup
+        '
+        Me.lblLookup.Location = New System.Drawing.Point(8, 246)
+        Me.lblLookup.Size = New System.Drawing.Size(48, 16)
+        Me.lblLookup.Text = "Lookup"
+        '
+        'txtSearch
+        '
+        Me.txtSearch.Location = New System.Drawing.Point(56, 244)
+        Me.txtSearch.MaxLength = 30
+        Me.txtSearch.Multiline = True
+        Me.txtSearch.Size = New System.Drawing.Size(128, 20)
+        Me.txtSearch.WordWrap = False
+        '
+        'btnBack
+        '
+        Me.btnBack.Location = New System.Drawing.Point(194, 244)
+        Me.btnBack.Size = New System.Drawing.Size(44, 20)
+        Me.btnBack.Text = "Back"
+        '
+        'cboSortBy
+        '
+        Me.cboSortBy.Location = New System.Drawing.Point(56, 3)
+        Me.cboSortBy.Size = New System.Drawing.Size(154, 22)
+        '
+        'picSortOrderDesc
+        '
+        Me.picSortOrderDesc.Image = CType(resources.GetObject("picSortOrderDesc.Image"), System.Drawing.Image)
+        Me.picSortOrderDesc.Location = New System.Drawing.Point(218, 6)
+        Me.picSortOrderDesc.Size = New System.Drawing.Size(17, 17)
+        Me.picSortOrderDesc.Visible = False
+        '
+        'picSortOrderAsc
+        '
+        Me.picSortOrderAsc.Image = CType(resources.GetObject("picSortOrderAsc.Image"), System.Drawing.Image)
+        Me.picSortOrderAsc.Location = New System.Drawing.Point(218, 6)
+        Me.picSortOrderAsc.Size = New System.Drawing.Size(17, 17)
+        '
+        'grdLookup
+        '
+        Me.grdLookup.GridLineColor = System.Drawing.SystemColors.Window
+        Me.grdLookup.Location = New System.Drawing.Point(2, 26)
+        Me.grdLookup.Size = New System.Drawing.Size(236, 212)
+        '
+        'mnuMain
+        '
+        Me.mnuMain.MenuItems.Add(Me.mnuEdit)
+        Me.mnuMain.MenuItems.Add(Me.mnuOptions)
+        '
+        'mnuEdit
+        '
+        Me.mnuEdit.Text = "Edit"
+        '
+        'mnuOptions
+        '
+        Me.mnuOptions.MenuItems.Add(Me.mnuAbout)
+        Me.mnuOptions.Text = "Options"
+        '
+        'mnuAbout
+        '
+        Me.mnuAbout.Text = "About..."
+        '
+        'lblSortBy
+        '
+        Me.lblSortBy.Location = New System.Drawing.Point(3, 7)
+        Me.lblSortBy.Size = New System.Drawing.Size(47, 16)
+        Me.lblSortBy.Text = "Sort By"
+        '
+        'FastLookup
+        '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
+        Me.Controls.Add(Me.lblSortBy)
+        Me.Controls.Add(Me.grdLookup)
+        Me.Controls.Add(Me.picSortOrderAsc)
+        Me.Controls.Add(Me.picSortOrderDesc)
+        Me.Controls.Add(Me.cboSortBy)
+        Me.Controls.Add(Me.btnBack)
+        Me.Controls.Add(Me.txtSearch)
+        Me.Controls.Add(Me.lblLookup)
+        Me.Menu = Me.mnuMain
+        Me.Text = "Lookup"
+
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Friend WithEvents lblLookup As System.Windows.Forms.Label
+    Friend WithEvents txtSearch As System.Windows.Forms.TextBox
+    Friend WithEvents btnBack As System.Windows.Forms.Button
+    Friend WithEvents cboSortBy As System.Windows.Forms.ComboBox
+    Friend WithEvents picSortOrderDesc As System.Windows.Forms.PictureBox
+    Friend WithEvents picSortOrderAsc As System.Windows.Forms.PictureBox
+    Friend WithEvents iplSIP As Microsoft.WindowsCE.Forms.InputPanel
+    Friend WithEvents grdLookup As System.Windows.Forms.DataGrid
+    Friend WithEvents mnuMain As System.Windows.Forms.MainMenu
+    Friend WithEvents lblSortBy As System.Windows.Forms.Label
+    Friend WithEvents mnuEdit As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuOptions As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAbout As System.Windows.Forms.MenuItem
+
+#End Region
+
+End Class
