@@ -1,7 +1,7 @@
 Module MainModule
 
-    Public LOC_SETTINGS_XML_DOC = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\LocalServerSettings.xml"
-    Public REM_SETTINGS_XML_DOC = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\ServerSettings.xml"
+    Public LOC_SETTINGS_XML_DOC = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\LocalServerSettings.xml"
+    Public REM_SETTINGS_XML_DOC = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\ServerSettings.xml"
     Public objReg As New LibraryMaster.DeviceRegistry
     Public objApp As New LibraryMaster.Application
     Public objDb As New LibraryMaster.Database

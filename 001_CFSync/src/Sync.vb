@@ -33,7 +33,7 @@ Class Sync
 
     ' Log file name
     Private Shared LOG_FILE = System.IO.Path.GetDirectoryName(System. _
-            Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) + _
+            Reflection.Assembly.GetExecutingAssembly().Location) + _
             "\" + "syncLog.txt"
 
     '*-------------------------------------------------------------------*

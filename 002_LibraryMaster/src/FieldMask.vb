@@ -128,7 +128,7 @@ ErrHandler:
                 ' error.
                 intPart = Int(CDbl(strTime) / 60)
                 dblMin = CDbl(strTime) / 60
-                intDec = InStr(1, dblMin, ".")
+                intDec = InStr(1, CStr(dblMin), ".")
                 If intDec > 0 Then
                     dblPart = CDbl(Mid(dblMin, intDec))
                 End If
@@ -143,7 +143,7 @@ ErrHandler:
                 ' 135. Fractions are rounded to whole minutes.
                 intPart = Int(CDbl(strTime))
                 dblMin = CDbl(strTime)
-                intDec = InStr(1, dblMin, ".")
+                intDec = InStr(1, CStr(dblMin), ".")
                 If intDec > 0 Then
                     dblPart = CDbl(Mid(dblMin, intDec))
                 End If

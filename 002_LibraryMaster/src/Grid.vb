@@ -3,17 +3,8 @@ Imports System.Reflection
 
 Public Class Grid
     Public Shared Sub SetBackgroundColor(ByVal dg As DataGrid, ByVal clr As Color)
-        Dim renderer As Object
-        Dim t As Type
-
-        ' Reads the grid's private m_renderer field through reflection; if the runtime's DataGrid
-        ' has no such field, GetField returns Nothing and this line throws.
-        renderer = dg.GetType().GetField("m_renderer", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dg)
-        t = renderer.GetType()
-        ' Swaps in a new brush for the renderer's m_brushEmptyBack field. Invalidate then forces a
-        ' repaint so the colour shows at once.
-        t.GetField("m_brushEmptyBack", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(renderer, New SolidBrush(clr))
-        dg.Invalidate()
+        ' Colours the grid's area that no row covers.
+        dg.BackgroundColor = clr
     End Sub
     Public Shared Sub HighlightRow(ByVal dg As DataGrid, ByVal e As MouseEventArgs)
         Dim myHitTest As DataGrid.HitTestInfo

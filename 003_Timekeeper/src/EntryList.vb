@@ -1,5 +1,4 @@
 Imports LibraryMaster
-Imports System.Data.Common
 Imports System.Data.SqlServerCe
 Imports System.ComponentModel
 Imports Microsoft.WindowsCE.Forms
@@ -383,7 +382,7 @@ Public Class EntryList
             OpenDatabase()
         Catch ex As Exception
             MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
-            Application.Exit()
+            Windows.Forms.Application.Exit()
             Exit Sub
         End Try
         'Determine if any company tables exist
@@ -415,7 +414,7 @@ Public Class EntryList
                         sqlcmdDetailCreate.ExecuteNonQuery()
                     Catch ex2 As Exception
                         MsgBox("Unable to create Detail table.", 16)
-                        Application.Exit()
+                        Windows.Forms.Application.Exit()
                         Exit Sub
                     End Try
                 End Try
@@ -429,13 +428,13 @@ Public Class EntryList
 
         If intTotalCompanies = 0 Then
             MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
-            Application.Exit()
+            Windows.Forms.Application.Exit()
             Exit Sub
         End If
 
         'Set up User Profile Table and update.
         If GetUserProfile() = False Then
-            Application.Exit()
+            Windows.Forms.Application.Exit()
             Exit Sub
         End If
         Me.Show()
@@ -443,7 +442,7 @@ Public Class EntryList
         LoadEntryList()
         'PTK 1.01 Now find out if LoadEntryList failed, and if so exit.
         If gblnExitApplication Then
-            Application.Exit()
+            Windows.Forms.Application.Exit()
             Exit Sub
         End If
         'Populate company code combo box.
@@ -462,7 +461,7 @@ Public Class EntryList
             Next
         Catch ex As Exception
             MsgBox("Unable to load Timekeeper Companies.", 16)
-            Application.Exit()
+            Windows.Forms.Application.Exit()
             Exit Sub
         End Try
 
@@ -520,7 +519,7 @@ Public Class EntryList
     Public Sub ExitApplication()
         UpdateUserProfile()
         CloseDatabase()
-        Application.Exit()
+        Windows.Forms.Application.Exit()
     End Sub
 
     Private Sub cboSortBy_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSortBy.SelectedIndexChanged

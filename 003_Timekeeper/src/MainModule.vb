@@ -8,7 +8,7 @@ Module MainModule
     Public APP_NAME As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
     Public APP_VERSION As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString
     Public APP_EXECUTABLE As String = _
-        System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) _
+        System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) _
         & "\" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ".exe"
 
     'Timekeeper Table Names
@@ -63,7 +63,7 @@ Module MainModule
     Public Sub Main()
         frmSplash.Show()
         ' Lets the splash form paint before the blocking registry and database work starts.
-        Application.DoEvents()
+        Windows.Forms.Application.DoEvents()
 
         '************************************************
         ' Verify user has been activated.
@@ -73,7 +73,7 @@ Module MainModule
             "Software\VB and VBA Program Settings\{0F8739B5-0704-4696-B1E5-D8E412DF9EB6}\72847677", _
             "1007368")
         ' An empty registry value means the device was never activated; Main then returns without
-        ' Application.Run, so the app ends.
+        ' Windows.Forms.Application.Run, so the app ends.
         If reg = "" Then
             MsgBox("This device has not been activated to synchronize with MAS 90 or MAS 200. " & _
             "Please activate this device via the Install PDA Application wizard.", MsgBoxStyle.Critical)
@@ -88,11 +88,11 @@ Module MainModule
             ' GetUser sets this flag when the database or the user table cannot be opened or
             ' created.
             If gblnExitApplication Then
-                Application.Exit()
+                Windows.Forms.Application.Exit()
             ElseIf gblnUserExists = False Then
                 MsgBox("No User selected. Please enter User Name and Password.", MsgBoxStyle.Exclamation)
                 gblnExitApplication = True
-                Application.Run(New Timekeeper.ChangeUser)
+                Windows.Forms.Application.Run(New Timekeeper.ChangeUser)
             ElseIf gblnRunChangeUser Then
                 Dim prompt As String = "TK User has been entered on this device. Do you wish to change the TK User?"
                 Dim style As MsgBoxStyle = MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Critical Or MsgBoxStyle.YesNo
@@ -100,14 +100,14 @@ Module MainModule
                 Dim response As MsgBoxResult = MsgBox(prompt, style, title)
                 If response = MsgBoxResult.Yes Then    ' User chose Yes.
                     gblnExitApplication = True
-                    Application.Run(New Timekeeper.ChangeUser)
+                    Windows.Forms.Application.Run(New Timekeeper.ChangeUser)
                 Else    ' User chose No.
                     MsgBox("Please synchronize to get Timekeeper data on your device.", MsgBoxStyle.Information)
-                    Application.Exit()
+                    Windows.Forms.Application.Exit()
                 End If
             Else
                 'Continue
-                Application.Run(New EntryList)
+                Windows.Forms.Application.Run(New EntryList)
             End If
         End If
     End Sub
