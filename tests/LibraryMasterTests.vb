@@ -33,4 +33,99 @@ Public Class LibraryMasterTests
         Assert.False(frm.Visible)
     End Sub
 
+    <Fact>
+    Public Sub SyncOptionsCreatesItsTableAndKeepsTheAcceptedOption()
+        NewDatabase()
+        Dim frm As New Sync With {.CompanyCode = "ABC", .ModCreatorCode = "TmKp", .AppName = "Timekeeper"}
+        frm.LoadSync()
+        Assert.True(Member(Of RadioButton)(frm, "rbtFullSync").Checked)
+        Click(Member(Of RadioButton)(frm, "rbtNoSync"))
+        Click(Member(Of Button)(frm, "btnAccept"))
+        Assert.Equal("3", Scalar("SELECT SyncOption FROM SyncOptions_HTLM WHERE AAAAAAAAAA = 'ABCTmKp'"))
+
+        Dim frmNext As New Sync With {.CompanyCode = "ABC", .ModCreatorCode = "TmKp", .AppName = "Timekeeper"}
+        frmNext.LoadSync()
+        Assert.True(Member(Of RadioButton)(frmNext, "rbtNoSync").Checked)
+        Assert.Equal("This sync option will not synchronize Timekeeper data.", Member(Of Label)(frmNext, "lblDescription").Text)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsNameVersionCopyrightWebSiteAndBuildDate()
+        Dim strExecutable As String = GetType(About).Assembly.Location
+        Dim frm As New About With {.AppName = "Timekeeper", .AppVersion = "1.2.3", .AppExecutable = strExecutable}
+        frm.LoadAbout()
+        frm.Show()
+        Assert.Equal("About Timekeeper", frm.Text)
+        Assert.Equal("Version 1.2.3", Member(Of Label)(frm, "lblVersion").Text)
+        Assert.Equal(ChrW(169) & " " & Today.Year & " EvriVan", Member(Of Label)(frm, "lblCopyright").Text)
+        Assert.Equal("http://www.evrivaninc.example", Member(Of Label)(frm, "lblWebSite").Text)
+        Assert.Equal("Build Date: " & IO.File.GetLastWriteTime(strExecutable).ToString("MM/dd/yyyy"), Member(Of Label)(frm, "lblBuildDate").Text)
+    End Sub
+
+    <Theory>
+    <InlineData("95", "95")>
+    <InlineData("1.5", "90")>
+    <InlineData("1:30", "90")>
+    <InlineData("-1.5", "-90")>
+    <InlineData("2:", "120")>
+    <InlineData(".", "0")>
+    <InlineData("12345", "0")>
+    <InlineData("1-2", "0")>
+    <InlineData("1.x", "0")>
+    Public Sub ConvertUnitsToMinutesReadsMinutesDecimalHoursAndClockTime(ByVal strTime As String, ByVal strMinutes As String)
+        Dim objMask As New FieldMask
+        objMask.SetMask(4, 2)
+        Assert.Equal(strMinutes, objMask.ConvertUnitsToMinutes(strTime))
+    End Sub
+
+    <Theory>
+    <InlineData("90", "1.50", "1:30")>
+    <InlineData("65", "1.08", "1:05")>
+    <InlineData("120", "2.00", "2:00")>
+    <InlineData("-90", "-1.50", "-1:30")>
+    <InlineData("abc", "0.00", "0:00")>
+    Public Sub MinutesAreShownAsDecimalHoursAndAsClockTime(ByVal strMinutes As String, ByVal strDecimal As String, ByVal strClock As String)
+        Dim objMask As New FieldMask
+        objMask.SetMask(4, 2)
+        Assert.Equal(strDecimal, objMask.FormatUnitsDecimal(strMinutes))
+        Assert.Equal(strClock, objMask.FormatUnitsClock(strMinutes))
+    End Sub
+
+    <Fact>
+    Public Sub VerifyMaskTakesBackTextPastTheMaskOrNotANumber()
+        Dim objMask As New FieldMask
+        Dim txt As New TextBox
+        objMask.SetMask(5, 3)
+        For Each strTyped As String In {"123456", "1.2345", "1.2.3", "1-2"}
+            txt.Text = "12.3"
+            objMask.VerifyMask(txt)
+            txt.Text = strTyped
+            objMask.VerifyMask(txt)
+            Assert.Equal("12.3", txt.Text)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GenericFunctionsSplitJoinSortAndQuote()
+        Assert.Equal("a/b/c", GenericFunctions.Translate("a~;~b~;~c", "~;~", "/"))
+        Assert.Equal("a~,~b~,~c", GenericFunctions.Pack({"a", "b", "c"}, "~,~"))
+        Assert.Equal("a", GenericFunctions.Pack({"a"}, "~,~"))
+        Dim strNames() As String = {"Name", "Code", "Amount"}
+        GenericFunctions.BubbleSort(strNames)
+        Assert.Equal({"Amount", "Code", "Name"}, strNames)
+        Assert.Equal("it''s", GenericFunctions.ConvertSingleQuote("it's"))
+    End Sub
+
+    <Fact>
+    Public Sub IsApplicationRunningTellsMissingRunningAndStopped()
+        Dim strRunning As String = Process.GetCurrentProcess().ProcessName
+        For Each strName As String In {strRunning, "Stopped"}
+            IO.Directory.CreateDirectory(Database.ROOT_DIRECTORY & strName)
+            IO.File.WriteAllText(Database.ROOT_DIRECTORY & strName & "\" & strName & ".exe", "")
+        Next
+        Assert.Equal("-1", LibraryMaster.Application.IsApplicationRunning("Missing"))
+        Assert.Equal("1", LibraryMaster.Application.IsApplicationRunning(strRunning))
+        Assert.Equal("0", LibraryMaster.Application.IsApplicationRunning("Stopped"))
+    End Sub
+
 End Class
