@@ -49,24 +49,89 @@ Module Helpers
         Return Enumerable.Range(0, intRows).Select(Function(r) String.Join("|", Enumerable.Range(0, intColumns).Select(Function(c) CStr(objGrid(r, c))))).ToArray()
     End Function
 
+    ''' <summary>A shared member of a type that the tests cannot see, such as a program's module.</summary>
+    Public Function CallShared(ByVal strType As String, ByVal strMethod As String, ByVal ParamArray objArgs() As Object) As Object
+        Return Type.GetType(strType, True).GetMethod(strMethod).Invoke(Nothing, objArgs)
+    End Function
+
+    Public Sub SetShared(ByVal strType As String, ByVal strField As String, ByVal objValue As Object)
+        SharedField(strType, strField).SetValue(Nothing, objValue)
+    End Sub
+
+    Public Function GetShared(ByVal strType As String, ByVal strField As String) As Object
+        Return SharedField(strType, strField).GetValue(Nothing)
+    End Function
+
+    Private Function SharedField(ByVal strType As String, ByVal strField As String) As Reflection.FieldInfo
+        Return Type.GetType(strType, True).GetField(strField, Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+    End Function
+
+    Public Sub SetActivation(ByVal strName As String, ByVal strValue As String)
+        Microsoft.Win32.Registry.SetValue(ACTIVATION_KEY, strName, strValue)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the stand-in sync server on a free port of 127.0.0.1 with the script, and points the
+    ''' local sync's registry values at it; the thread ends once the server has answered ENDSYNC.
+    ''' </summary>
+    Public Function StartServer(ByVal strScript As String, ByRef intPort As Integer) As Threading.Thread
+        Dim objFree As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objFree.Start()
+        Dim strPort As String = CStr(CType(objFree.LocalEndpoint, Net.IPEndPoint).Port)
+        objFree.Stop()
+        intPort = CInt(strPort)
+        SetActivation("IPAddress", "127.0.0.1")
+        SetActivation("Port", strPort)
+        Dim strScriptFile As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(strScriptFile, strScript)
+        Dim objServer As New Threading.Thread(Sub() CallShared("PdaSyncServer.Server, PdaSyncServer", "Main", New Object() {New String() {strPort, strScriptFile}})) With {.IsBackground = True}
+        objServer.Start()
+        For intTry As Integer = 1 To 50
+            Try
+                Using objProbe As New Net.Sockets.TcpClient("127.0.0.1", intPort)
+                End Using
+                Exit For
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Return objServer
+    End Function
+
+    ''' <summary>
+    ''' Runs the action while a timer hands every open form, every 50 ms, to the step. After 30
+    ''' seconds it closes them instead, so that a window nobody answers fails the test, not hangs it.
+    ''' </summary>
+    Public Sub Drive(ByVal action As Action, ByVal stepForm As Action(Of Form))
+        Dim dtmGiveUp As Date = Now.AddSeconds(30)
+        Using objTimer As New Timer With {.Interval = 50}
+            AddHandler objTimer.Tick, Sub()
+                                          For Each frm As Form In Windows.Forms.Application.OpenForms.Cast(Of Form)().ToArray()
+                                              If Now > dtmGiveUp Then frm.Close() Else stepForm(frm)
+                                          Next
+                                      End Sub
+            objTimer.Start()
+            action()
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Runs the action and answers each message box it shows with the button named strAnswer;
     ''' gives the texts of the boxes answered.
     ''' </summary>
     Public Function Answer(ByVal strAnswer As String, ByVal action As Action) As List(Of String)
         Dim lstTexts As New List(Of String)
-        Using objTimer As New Timer With {.Interval = 50}
-            AddHandler objTimer.Tick, Sub()
-                                          For Each frm As Form In Windows.Forms.Application.OpenForms.Cast(Of Form)().ToArray()
-                                              If frm.GetType().Name <> "MessageBoxForm" Then Continue For
-                                              lstTexts.Add(Member(Of String)(frm, "msgbox_text"))
-                                              frm.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = strAnswer).PerformClick()
-                                          Next
-                                      End Sub
-            objTimer.Start()
-            action()
-        End Using
+        Drive(action, Sub(frm) AnswerMessageBox(frm, strAnswer, lstTexts))
         Return lstTexts
     End Function
+
+    ''' <summary>When the form is a message box, keeps its text and clicks the button named strAnswer.</summary>
+    Public Sub AnswerMessageBox(ByVal frm As Form, ByVal strAnswer As String, ByVal lstTexts As List(Of String))
+        If frm.GetType().Name <> "MessageBoxForm" OrElse Not frm.Visible Then Exit Sub
+        Dim btnAnswer As Button = frm.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = strAnswer)
+        If btnAnswer Is Nothing Then Exit Sub
+        lstTexts.Add(Member(Of String)(frm, "msgbox_text"))
+        btnAnswer.PerformClick()
+    End Sub
 
 End Module

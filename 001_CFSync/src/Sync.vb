@@ -526,15 +526,6 @@ Class Sync
                             intArrIndex = 0
                         End If
 
-                        '*-------------------------------------------------------------------*
-                        '* Convert date to US format for use in SQL statements
-                        '*                                               **
-                        '*-------------------------------------------------------------------*
-                        If strColDataType(intArrIndex) = "135" Then ' visDate
-                            strCurField = Mid(strCurField, 5, 2) & "/" & Mid(strCurField, 7, 2) & "/" & _
-                                Mid(strCurField, 1, 4)
-                        End If
-
                         '*------------------------------------------------------------------------*
                         '* intArrIndex will be 0 for the first field in the string, so we   **
                         '* start new field, value and update lists                  **
@@ -559,6 +550,15 @@ Class Sync
                                 Exit For
                             End If
                         Next intRecordNumber
+
+                        '*-------------------------------------------------------------------*
+                        '* Convert date to US format for use in SQL statements
+                        '*                                               **
+                        '*-------------------------------------------------------------------*
+                        If strColDataType(intRecordNumber) = "135" Then ' visDate
+                            strCurField = Mid(strCurField, 5, 2) & "/" & Mid(strCurField, 7, 2) & "/" & _
+                                Mid(strCurField, 1, 4)
+                        End If
 
                         ' Build the record array from the sent fields
                         ReDim Preserve strRecordArr(UBound(strColName) - 1)
@@ -591,7 +591,7 @@ Class Sync
                                     strCurFldValue = CType(strRecordArr(intRecordNumber), Byte)
                                 Case "3"      ' Integer
                                     strValueType = "N"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Byte)
+                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Integer)
                                 Case "11"     ' Boolean
                                     strValueType = "N"
                                     ' Mark this cell True or False

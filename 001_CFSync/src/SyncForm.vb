@@ -69,7 +69,7 @@ Public Class SyncForm
     End Sub
 
     Private Sub SyncForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Application.Exit()
+        Application.ExitThread()
     End Sub
 
 End Class

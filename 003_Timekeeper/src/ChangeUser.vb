@@ -94,7 +94,7 @@ Public Class ChangeUser
         Catch ex As Exception
             MsgBox("Unable to update User table.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
             ' Without a saved user row the next sync has no credentials, so the application exits.
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End Try
         ' On a first run or a run started by the sync program, the device has no data yet, so the
@@ -102,10 +102,10 @@ Public Class ChangeUser
         If Not gblnUserExists Or gblnRunChangeUser Then
             'called from sync program
             MsgBox("Please synchronize to get Timekeeper data on your device.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
         End If
         If gblnExitApplication Then
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
         Else
             iplSIP.Enabled = False
             Me.Hide()
@@ -115,7 +115,7 @@ Public Class ChangeUser
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         iplSIP.Enabled = False
         If gblnExitApplication Then
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
         Else
             Me.Hide()
         End If
@@ -187,7 +187,7 @@ Public Class ChangeUser
                 MsgBox("All application data has been successfully removed.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
             End If
             ' After Yes, the application exits whether or not every drop succeeded.
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
         End If
     End Sub
 
@@ -275,7 +275,7 @@ Public Class ChangeUser
     ''' </summary>
     Private Sub ChangeUser_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If gblnExitApplication Then
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
         Else
             iplSIP.Enabled = False
             e.Cancel = True

@@ -382,7 +382,7 @@ Public Class EntryList
             OpenDatabase()
         Catch ex As Exception
             MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End Try
         'Determine if any company tables exist
@@ -414,7 +414,7 @@ Public Class EntryList
                         sqlcmdDetailCreate.ExecuteNonQuery()
                     Catch ex2 As Exception
                         MsgBox("Unable to create Detail table.", 16)
-                        Windows.Forms.Application.Exit()
+                        Windows.Forms.Application.ExitThread()
                         Exit Sub
                     End Try
                 End Try
@@ -428,13 +428,13 @@ Public Class EntryList
 
         If intTotalCompanies = 0 Then
             MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End If
 
         'Set up User Profile Table and update.
         If GetUserProfile() = False Then
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End If
         Me.Show()
@@ -442,7 +442,7 @@ Public Class EntryList
         LoadEntryList()
         'PTK 1.01 Now find out if LoadEntryList failed, and if so exit.
         If gblnExitApplication Then
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End If
         'Populate company code combo box.
@@ -461,7 +461,7 @@ Public Class EntryList
             Next
         Catch ex As Exception
             MsgBox("Unable to load Timekeeper Companies.", 16)
-            Windows.Forms.Application.Exit()
+            Windows.Forms.Application.ExitThread()
             Exit Sub
         End Try
 
@@ -519,7 +519,7 @@ Public Class EntryList
     Public Sub ExitApplication()
         UpdateUserProfile()
         CloseDatabase()
-        Windows.Forms.Application.Exit()
+        Windows.Forms.Application.ExitThread()
     End Sub
 
     Private Sub cboSortBy_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSortBy.SelectedIndexChanged

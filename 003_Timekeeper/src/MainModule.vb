@@ -88,7 +88,7 @@ Module MainModule
             ' GetUser sets this flag when the database or the user table cannot be opened or
             ' created.
             If gblnExitApplication Then
-                Windows.Forms.Application.Exit()
+                Windows.Forms.Application.ExitThread()
             ElseIf gblnUserExists = False Then
                 MsgBox("No User selected. Please enter User Name and Password.", MsgBoxStyle.Exclamation)
                 gblnExitApplication = True
@@ -103,7 +103,7 @@ Module MainModule
                     Windows.Forms.Application.Run(New Timekeeper.ChangeUser)
                 Else    ' User chose No.
                     MsgBox("Please synchronize to get Timekeeper data on your device.", MsgBoxStyle.Information)
-                    Windows.Forms.Application.Exit()
+                    Windows.Forms.Application.ExitThread()
                 End If
             Else
                 'Continue
