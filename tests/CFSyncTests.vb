@@ -1,9 +1,7 @@
 Public Class CFSyncTests
 
-    Private Const PROGRAM As String = "CF_Sync.MainModule, CFSync"
     Private Shared ReadOnly objSync As Type = Type.GetType("CF_Sync.Sync, CFSync", True)
-    Private Shared ReadOnly strSample As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample-script.txt"))
-    Private Shared ReadOnly strSettingsFile As String = CStr(GetShared(PROGRAM, "REM_SETTINGS_XML_DOC"))
+    Private Shared ReadOnly strSettingsFile As String = CStr(GetShared(CFSYNC, "REM_SETTINGS_XML_DOC"))
 
     ''' <summary>Runs a server command on the device as Synchronize does; gives the parameters sent back.</summary>
     Private Shared Function Run(ByVal strCommand As String, ByVal strParameters As String) As String
@@ -17,20 +15,10 @@ Public Class CFSyncTests
         Return CStr(objSync.GetField("strException").GetValue(Nothing))
     End Function
 
-    ''' <summary>Starts CFSync as a fresh process would, with the splash form not yet shown.</summary>
-    Private Shared Sub StartCFSync(ByVal ParamArray strArgs() As String)
-        SetShared(PROGRAM, "frmSplash", Activator.CreateInstance(Type.GetType("CF_Sync.Splash, CFSync", True)))
-        CallShared(PROGRAM, "Main", New Object() {strArgs})
-        SetShared(PROGRAM, "frmSync", Nothing)
-    End Sub
-
     <Fact>
     Public Sub LocalSyncRunsTheServersCommandsIntoTheDatabase()
         NewDatabase()
-        Dim objServer As Threading.Thread = StartServer(strSample, 0)
-        StartCFSync("local")
-        Assert.True(objServer.Join(10000))
-        Database.OpenDatabase()
+        SyncSample()
         Assert.Equal(2L, Scalar("SELECT count(*) FROM Company_HTLM WHERE CompanyCode IN ('ABC', 'XYZ')"))
         Assert.Equal("Community Charity", Scalar("SELECT Name FROM ABC_Customer_TmKp WHERE NoCharge = 'Y'"))
         Assert.Equal(0.5, Scalar("SELECT BillingRate FROM XYZ_Activity_TmKp WHERE ActivityCode = 'MILEAGE'"))

@@ -3,6 +3,8 @@
 
 Module Helpers
 
+    Public Const CFSYNC As String = "CF_Sync.MainModule, CFSync"
+    Public ReadOnly strSample As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample-script.txt"))
     Public Const ACTIVATION_KEY As String = "HKEY_CURRENT_USER\Software\VB and VBA Program Settings\{0F8739B5-0704-4696-B1E5-D8E412DF9EB6}\72847677"
 
     ''' <summary>Deletes the device database and creates it empty, leaving the shared connection open.</summary>
@@ -43,10 +45,10 @@ Module Helpers
         Raise(objGrid, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, objCell.X + 2, objCell.Y + 2, 0))
     End Sub
 
-    ''' <summary>The text of every cell in the grid's first columns, row by row.</summary>
-    Public Function GridRows(ByVal objGrid As DataGrid, ByVal intColumns As Integer) As String()
+    ''' <summary>The text of the grid's cells in the given columns, row by row.</summary>
+    Public Function GridRows(ByVal objGrid As DataGrid, ByVal ParamArray intColumns() As Integer) As String()
         Dim intRows As Integer = objGrid.BindingContext(objGrid.DataSource, objGrid.DataMember).Count
-        Return Enumerable.Range(0, intRows).Select(Function(r) String.Join("|", Enumerable.Range(0, intColumns).Select(Function(c) CStr(objGrid(r, c))))).ToArray()
+        Return Enumerable.Range(0, intRows).Select(Function(r) String.Join("|", intColumns.Select(Function(c) CStr(objGrid(r, c))))).ToArray()
     End Function
 
     ''' <summary>A shared member of a type that the tests cannot see, such as a program's module.</summary>
@@ -98,6 +100,21 @@ Module Helpers
         Return objServer
     End Function
 
+    ''' <summary>Starts CFSync as a fresh process would, with the splash form not yet shown.</summary>
+    Public Sub StartCFSync(ByVal ParamArray strArgs() As String)
+        SetShared(CFSYNC, "frmSplash", Activator.CreateInstance(Type.GetType("CF_Sync.Splash, CFSync", True)))
+        CallShared(CFSYNC, "Main", New Object() {strArgs})
+        SetShared(CFSYNC, "frmSync", Nothing)
+    End Sub
+
+    ''' <summary>A local sync of CFSync with the stand-in server's sample script; leaves the database open.</summary>
+    Public Sub SyncSample()
+        Dim objServer As Threading.Thread = StartServer(strSample, 0)
+        StartCFSync("local")
+        Assert.True(objServer.Join(10000))
+        Database.OpenDatabase()
+    End Sub
+
     ''' <summary>
     ''' Runs the action while a timer hands every open form, every 50 ms, to the step. After 30
     ''' seconds it closes them instead, so that a window nobody answers fails the test, not hangs it.
@@ -116,19 +133,22 @@ Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Runs the action and answers each message box it shows with the button named strAnswer;
+    ''' Runs the action and answers each message box it shows with the button named in strAnswers;
     ''' gives the texts of the boxes answered.
     ''' </summary>
-    Public Function Answer(ByVal strAnswer As String, ByVal action As Action) As List(Of String)
+    Public Function Answer(ByVal strAnswers As String, ByVal action As Action) As List(Of String)
         Dim lstTexts As New List(Of String)
-        Drive(action, Sub(frm) AnswerMessageBox(frm, strAnswer, lstTexts))
+        Drive(action, Sub(frm) AnswerMessageBox(frm, strAnswers, lstTexts))
         Return lstTexts
     End Function
 
-    ''' <summary>When the form is a message box, keeps its text and clicks the button named strAnswer.</summary>
-    Public Sub AnswerMessageBox(ByVal frm As Form, ByVal strAnswer As String, ByVal lstTexts As List(Of String))
+    ''' <summary>
+    ''' When the form is a message box, keeps its text and clicks its button named in strAnswers
+    ''' ("Yes,OK": Yes, else OK).
+    ''' </summary>
+    Public Sub AnswerMessageBox(ByVal frm As Form, ByVal strAnswers As String, ByVal lstTexts As List(Of String))
         If frm.GetType().Name <> "MessageBoxForm" OrElse Not frm.Visible Then Exit Sub
-        Dim btnAnswer As Button = frm.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = strAnswer)
+        Dim btnAnswer As Button = strAnswers.Split(","c).SelectMany(Function(a) frm.Controls.OfType(Of Button)().Where(Function(b) b.Text.Replace("&", "") = a)).FirstOrDefault()
         If btnAnswer Is Nothing Then Exit Sub
         lstTexts.Add(Member(Of String)(frm, "msgbox_text"))
         btnAnswer.PerformClick()

@@ -17,15 +17,15 @@ Public Class LibraryMasterTests
         Dim txtCaller As New TextBox
         Dim frm As Lookup = NewLookup(txtCaller)
         Dim grd As DataGrid = Member(Of DataGrid)(frm, "grdLookup")
-        Assert.Equal({"AB1|Zebra", "AB2|Apple", "CD1|Mango"}, GridRows(grd, 2))
+        Assert.Equal({"AB1|Zebra", "AB2|Apple", "CD1|Mango"}, GridRows(grd, 0, 1))
 
         Member(Of TextBox)(frm, "txtSearch").Text = "AB"
-        Assert.Equal({"AB1|Zebra", "AB2|Apple"}, GridRows(grd, 2))
+        Assert.Equal({"AB1|Zebra", "AB2|Apple"}, GridRows(grd, 0, 1))
 
         Click(Member(Of PictureBox)(frm, "picSortOrderAsc"))
-        Assert.Equal({"AB2|Apple", "AB1|Zebra"}, GridRows(grd, 2))
+        Assert.Equal({"AB2|Apple", "AB1|Zebra"}, GridRows(grd, 0, 1))
         Click(Member(Of PictureBox)(frm, "picSortOrderDesc"))
-        Assert.Equal({"AB1|Zebra", "AB2|Apple"}, GridRows(grd, 2))
+        Assert.Equal({"AB1|Zebra", "AB2|Apple"}, GridRows(grd, 0, 1))
 
         Tap(grd, 1)
         Assert.Equal("AB2", txtCaller.Text)

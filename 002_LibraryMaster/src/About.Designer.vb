@@ -69,6 +69,7 @@ Partial Class About
         '
         'About
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.picLogo)
         Me.Controls.Add(Me.lblBuildDate)
         Me.Controls.Add(Me.lblCopyright)

@@ -100,6 +100,7 @@ Partial Class Sync
         '
         'Sync
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.lblDescription)
         Me.Controls.Add(Me.btnAccept)

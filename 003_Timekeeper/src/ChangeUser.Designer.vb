@@ -133,6 +133,7 @@ Partial Class ChangeUser
         '
         'ChangeUser
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnAccept)
         Me.Controls.Add(Me.lblDescription)

@@ -369,6 +369,7 @@ Partial Class EntryDetail
         '
         'EntryDetail
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.scrScrollBar)
         Me.Controls.Add(Me.pnlMain)
         Me.Menu = Me.mnuMain

@@ -125,6 +125,7 @@ Partial Class EntryList
         '
         'EntryList
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.picLogo)
         Me.Controls.Add(Me.cboSortBy)
         Me.Controls.Add(Me.lblSortBy)

@@ -165,6 +165,7 @@ Partial Public Class EntrySummary
         '
         'EntrySummary
         '
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.lblDoNotBillValue)
         Me.Controls.Add(Me.lblNoChargeValue)
         Me.Controls.Add(Me.lblBillableValue)
