@@ -42,7 +42,9 @@ Module Helpers
 
     Public Sub Tap(ByVal objGrid As DataGrid, ByVal intRow As Integer)
         Dim objCell As Drawing.Rectangle = objGrid.GetCellBounds(intRow, 0)
-        Raise(objGrid, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, objCell.X + 2, objCell.Y + 2, 0))
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, objCell.X + 2, objCell.Y + 2, 0)
+        Raise(objGrid, "OnMouseDown", e)
+        Raise(objGrid, "OnMouseUp", e)
     End Sub
 
     ''' <summary>The text of the grid's cells in the given columns, row by row.</summary>
