@@ -1,21 +1,35 @@
 Public Class LibraryMasterTests
 
-    Private Shared Function NewLookup(ByVal txtCaller As TextBox) As Lookup
+    ''' <summary>
+    ''' Shows a lookup dialog of the type over a table of books with the given codes, sorted by code,
+    ''' as its callers set it up.
+    ''' </summary>
+    Private Shared Function ShowLookup(ByVal objType As Type, ByVal txtCaller As TextBox, ByVal ParamArray strBooks() As String) As Form
         NewDatabase()
         Execute("CREATE TABLE Books (Code nvarchar(10) PRIMARY KEY, Title nvarchar(30))")
-        Execute("INSERT INTO Books VALUES ('AB1', 'Zebra'), ('AB2', 'Apple'), ('CD1', 'Mango')")
-        Dim frm As New Lookup With {.DbTableName = "Books", .DbColumnName1 = "Code", .DbColumnName2 = "Title",
-                                    .DbSortByColumnName = "Code", .GrdIDColumn = "0", .GrdSortByColumns = "Code:Code;Title:Title",
-                                    .TextBoxControl = txtCaller, .DbSortOrder = "a", .SearchText = ""}
+        Execute("INSERT INTO Books VALUES " & String.Join(", ", strBooks.Select(Function(b) "('" & b.Replace("|", "', '") & "')")))
+        Dim frm As Object = Activator.CreateInstance(objType)
+        frm.DbTableName = "Books"
+        frm.DbColumnName1 = "Code"
+        frm.DbColumnName2 = "Title"
+        frm.DbSortByColumnName = "Code"
+        frm.DbSortOrder = "a"
+        frm.GrdIDColumn = "0"
+        frm.GrdSortByColumns = "Code:Code;Title:Title"
+        frm.TextBoxControl = txtCaller
+        frm.SearchText = ""
         frm.LoadLookup()
         frm.Show()
-        Return frm
+        Return DirectCast(frm, Form)
     End Function
 
-    <Fact>
-    Public Sub LookupShowsNarrowsSortsAndReturnsTheTappedRow()
+    <Theory>
+    <InlineData(GetType(Lookup))>
+    <InlineData(GetType(FastLookup))>
+    <InlineData(GetType(PageLookup))>
+    Public Sub LookupShowsNarrowsSortsAndReturnsTheTappedRow(ByVal objType As Type)
         Dim txtCaller As New TextBox
-        Dim frm As Lookup = NewLookup(txtCaller)
+        Dim frm As Form = ShowLookup(objType, txtCaller, "AB1|Zebra", "AB2|Apple", "CD1|Mango")
         Dim grd As DataGrid = Member(Of DataGrid)(frm, "grdLookup")
         Assert.Equal({"AB1|Zebra", "AB2|Apple", "CD1|Mango"}, GridRows(grd, 0, 1))
 
@@ -29,8 +43,22 @@ Public Class LibraryMasterTests
 
         Tap(grd, 1)
         Assert.Equal("AB2", txtCaller.Text)
-        Assert.Equal("AB2", frm.SelectedRecID)
+        Assert.Equal("AB2", CStr(CObj(frm).SelectedRecID))
         Assert.False(frm.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PageLookupPagesNineRowsForwardAndBack()
+        Dim frm As Form = ShowLookup(GetType(PageLookup), New TextBox, Enumerable.Range(1, 12).Select(Function(i) "B" & i.ToString("00") & "|Title " & i).ToArray())
+        Dim grd As DataGrid = Member(Of DataGrid)(frm, "grdLookup")
+        Dim lblPage As Label = Member(Of Label)(frm, "lblPage")
+        Dim lstPages As New List(Of String) From {lblPage.Text & ": " & String.Join(",", GridRows(grd, 0))}
+        For Each strButton As String In {"btnNext", "btnNext", "btnPrev"}
+            Click(Member(Of Button)(frm, strButton))
+            lstPages.Add(lblPage.Text & ": " & String.Join(",", GridRows(grd, 0)))
+        Next
+        Dim strFirst As String = "Page 1 of 2: B01,B02,B03,B04,B05,B06,B07,B08,B09"
+        Assert.Equal({strFirst, "Page 2 of 2: B10,B11,B12", "Page 2 of 2: B10,B11,B12", strFirst}, lstPages)
     End Sub
 
     <Fact>

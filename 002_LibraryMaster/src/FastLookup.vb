@@ -483,6 +483,7 @@ Public Class FastLookup
 
             grdLookup.DataSource = dbDataRows
             grdLookup.Refresh()
+            blnLoadingLookup = False
         Catch Ex As Exception
             MsgBox("Unable to load the data.", MsgBoxStyle.Critical)
         End Try
@@ -573,8 +574,7 @@ Public Class FastLookup
         Grid.HideVScrollBar(grdLookup)
         grdLookup.Visible = True
         LoadData()
-        ' Runs after LoadData, so the combo's change handler sees blnLoadingLookup set and does
-        ' not reload a second time.
+        ' Selecting the sort entries reloads the list, sorted ascending by the entry selected.
         LoadSortBy()
         SetSortBy()
 
