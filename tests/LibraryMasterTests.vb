@@ -23,6 +23,19 @@ Public Class LibraryMasterTests
         Return DirectCast(frm, Form)
     End Function
 
+    <Fact>
+    Public Sub DatabaseOpensOnlyAnExistingFileAndNamesATablesKeyColumn()
+        Database.CloseDatabase()
+        IO.File.Delete(Database.dbPath)
+        Assert.ThrowsAny(Of Exception)(Sub() Database.OpenDatabase())
+        Database.dbEngine.CreateDatabase()
+        Assert.ThrowsAny(Of Exception)(Sub() Database.dbEngine.CreateDatabase())
+        Database.OpenDatabase()
+        Execute("CREATE TABLE Books (Title nvarchar(30), Code nvarchar(10) PRIMARY KEY)")
+        Assert.Equal("Code", Database.GetKeyColumnName("Books"))
+        Assert.Null(Database.GetKeyColumnName("Missing"))
+    End Sub
+
     <Theory>
     <InlineData(GetType(Lookup))>
     <InlineData(GetType(FastLookup))>
