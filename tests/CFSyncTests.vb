@@ -27,7 +27,7 @@ Public Class CFSyncTests
 
     <Fact>
     Public Sub WirelessStartWithoutActivationSaysSoAndEnds()
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(ACTIVATION_KEY.Substring(ACTIVATION_KEY.IndexOf("\"c) + 1)).DeleteValue("1007368", False)
+        SetActivation("1007368", Nothing)
         Dim lstTexts As List(Of String) = Answer("OK", Sub() StartCFSync())
         Assert.Equal({"This device has not been activated to synchronize with MAS 90 or MAS 200. Please activate this device via the Install PDA Application wizard."}, lstTexts)
     End Sub

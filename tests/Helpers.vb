@@ -7,10 +7,15 @@ Module Helpers
     Public ReadOnly strSample As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample-script.txt"))
     Public Const ACTIVATION_KEY As String = "HKEY_CURRENT_USER\Software\VB and VBA Program Settings\{0F8739B5-0704-4696-B1E5-D8E412DF9EB6}\72847677"
 
-    ''' <summary>Deletes the device database and creates it empty, leaving the shared connection open.</summary>
-    Public Sub NewDatabase()
+    ''' <summary>Closes the shared connection and deletes the device database.</summary>
+    Public Sub DeleteDatabase()
         Database.CloseDatabase()
         IO.File.Delete(Database.dbPath)
+    End Sub
+
+    ''' <summary>Deletes the device database and creates it empty, leaving the shared connection open.</summary>
+    Public Sub NewDatabase()
+        DeleteDatabase()
         Database.dbEngine.CreateDatabase()
         Database.OpenDatabase()
     End Sub
@@ -70,8 +75,13 @@ Module Helpers
         Return Type.GetType(strType, True).GetField(strField, Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
     End Function
 
+    ''' <summary>Sets a value of the activation key, or deletes it when strValue is Nothing.</summary>
     Public Sub SetActivation(ByVal strName As String, ByVal strValue As String)
-        Microsoft.Win32.Registry.SetValue(ACTIVATION_KEY, strName, strValue)
+        If strValue IsNot Nothing Then
+            Microsoft.Win32.Registry.SetValue(ACTIVATION_KEY, strName, strValue)
+        Else
+            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(ACTIVATION_KEY.Substring(ACTIVATION_KEY.IndexOf("\"c) + 1)).DeleteValue(strName, False)
+        End If
     End Sub
 
     ''' <summary>

@@ -25,8 +25,7 @@ Public Class LibraryMasterTests
 
     <Fact>
     Public Sub DatabaseOpensOnlyAnExistingFileAndNamesATablesKeyColumn()
-        Database.CloseDatabase()
-        IO.File.Delete(Database.dbPath)
+        DeleteDatabase()
         Assert.ThrowsAny(Of Exception)(Sub() Database.OpenDatabase())
         Database.dbEngine.CreateDatabase()
         Assert.ThrowsAny(Of Exception)(Sub() Database.dbEngine.CreateDatabase())

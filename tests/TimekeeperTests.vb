@@ -57,13 +57,12 @@ Public Class TimekeeperTests
 
     <Fact>
     Public Sub StartChecksActivationThenAsksForTheUserUntilTheFirstSync()
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(ACTIVATION_KEY.Substring(ACTIVATION_KEY.IndexOf("\"c) + 1)).DeleteValue("1007368", False)
+        SetActivation("1007368", Nothing)
         Assert.Equal({"This device has not been activated to synchronize with MAS 90 or MAS 200. Please activate this device via the Install PDA Application wizard."},
                      Answer("OK", AddressOf StartTimekeeper))
 
         SetActivation("1007368", "DEV01")
-        Database.CloseDatabase()
-        IO.File.Delete(Database.dbPath)
+        DeleteDatabase()
         Dim lstTexts As New List(Of String)
         Dim strTitle As String = Nothing
         Drive(AddressOf StartTimekeeper,
