@@ -67,7 +67,7 @@ Public Class CFSyncTests
     End Sub
 
     <Fact>
-    Public Sub AnAbortedSyncWritesTheLogAndOffersToOpenIt()
+    Public Sub AnAbortedSyncWritesTheLogAndOpensItInPocketWord()
         NewDatabase()
         SetActivation("1007368", "DEV01")
         Dim intPort As Integer
@@ -77,7 +77,7 @@ Public Class CFSyncTests
         Dim strStatus As String = Nothing
         Drive(Sub() StartCFSync(),
               Sub(frm)
-                  AnswerMessageBox(frm, "No", lstTexts)
+                  AnswerMessageBox(frm, "Yes", lstTexts)
                   If frm.GetType().Name = "SyncForm" AndAlso strStatus Is Nothing Then
                       strStatus = ""
                       frm.BeginInvoke(Sub()
@@ -90,7 +90,18 @@ Public Class CFSyncTests
         Assert.Equal({"Errors occurred during synchronization. Do you wish to view the sync log?"}, lstTexts)
         Assert.Equal("Synchronization aborted", strStatus)
         Assert.Contains("The MAS 90 data is locked", IO.File.ReadAllText(CStr(GetShared("CF_Sync.Sync, CFSync", "LOG_FILE"))))
+        ' Pocket Word ends at once when the log's path does not reach it whole.
+        Threading.Thread.Sleep(3000)
+        Process.GetProcesses().Single(Function(p) CommandLine(p).Contains("pword.exe")).Kill()
     End Sub
+
+    Private Shared Function CommandLine(ByVal objProcess As Process) As String
+        Try
+            Return IO.File.ReadAllText("/proc/" & objProcess.Id & "/cmdline")
+        Catch ex As IO.IOException ' the process has ended
+            Return ""
+        End Try
+    End Function
 
     <Theory>
     <InlineData("A2345678901234567890123456789012X~,~STRING:Code(5)~,~0", "1007^Table name A2345678901234567890123456789012X is too long.^")>

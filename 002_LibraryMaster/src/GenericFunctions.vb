@@ -85,8 +85,8 @@ Public Class GenericFunctions
         Next topNdx
     End Sub
     Public Shared Sub OpenFileInTextEditor(ByVal strTextEditor As String, ByVal strDocument As String)
-        ' Starts the editor with the document path as its argument and returns without waiting for
-        ' it.
-        Process.Start(strTextEditor, strDocument)
+        ' Starts the editor with the document path as one quoted argument and returns without
+        ' waiting for it.
+        Process.Start(strTextEditor, """" & strDocument & """")
     End Sub
 End Class
