@@ -158,13 +158,18 @@ Public Class LibraryMasterTests
 
     <Fact>
     Public Sub IsApplicationRunningTellsMissingRunningAndStopped()
-        Dim strRunning As String = Process.GetCurrentProcess().ProcessName
-        For Each strName As String In {strRunning, "Stopped"}
+        For Each strName As String In {"pword", "Stopped"}
             IO.Directory.CreateDirectory(Database.ROOT_DIRECTORY & strName)
             IO.File.WriteAllText(Database.ROOT_DIRECTORY & strName & "\" & strName & ".exe", "")
         Next
         Assert.Equal("-1", LibraryMaster.Application.IsApplicationRunning("Missing"))
-        Assert.Equal("1", LibraryMaster.Application.IsApplicationRunning(strRunning))
+        ' Pocket Word's stand-in, a Mono program in a process of its own, showing a file.
+        Dim objWord As Process = Process.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pword.exe"), """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample-script.txt") & """")
+        Try
+            Assert.Equal("1", LibraryMaster.Application.IsApplicationRunning("pword"))
+        Finally
+            objWord.Kill()
+        End Try
         Assert.Equal("0", LibraryMaster.Application.IsApplicationRunning("Stopped"))
     End Sub
 
