@@ -142,9 +142,25 @@ Public Class CFSyncTests
     End Sub
 
     <Fact>
-    Public Sub DeleteTableDropsItAndReportsAMissingOne()
+    Public Sub EachTableIsWrittenAndClearedWithItsOwnColumnsAndKey()
+        NewDatabase()
+        Run("CREATETABLE", "Visits~,~STRING:Code(5)~;~DATE:Day~,~0")
+        Run("CREATETABLE", "Trips~,~INTEGER:Miles~;~STRING:Code(5)~,~0")
+        Run("WRITERECORDS", "Visits~,~20240305~.~A~,~~,~0~,~0")
+        Run("DELETERECORDS", "Trips~,~T0~,~")
+        Run("WRITERECORDS", "Trips~,~7~.~T1~;~8~.~T2~,~~,~0~,~0")
+        Assert.Null(SyncError())
+        Execute("UPDATE Trips SET Modified = 1")
+        Run("CLEARMODIFIEDBITS", "Trips~,~0~,~0")
+        Assert.Equal("Trips~,~0~,~", Run("GETMODIFIEDRECORDS", "Trips~,~0~,~"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateTableReportsAnExistingTableAndDeleteTableAMissingOne()
         NewDatabase()
         Run("CREATETABLE", "Trips~,~STRING:Code(5)~,~0")
+        Run("CREATETABLE", "Trips~,~STRING:Code(5)~,~0")
+        Assert.StartsWith("1002^", SyncError())
         Run("DELETETABLE", "Trips")
         Assert.Equal(0L, Scalar("SELECT count(*) FROM sqlite_master"))
         Run("DELETETABLE", "Trips")

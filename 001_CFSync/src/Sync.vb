@@ -300,9 +300,9 @@ Class Sync
             End Try
 
             '*-------------------------------------------------------------------*
-            '* Close the database                                             **
+            '* Close the database, keeping the creation error for the server  **
             '*-------------------------------------------------------------------*
-            CloseDatabase()
+            LibraryMaster.Database.CloseDatabase()
 
         Catch ex As Exception
             strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
@@ -375,7 +375,8 @@ Class Sync
                     strLastTableAccessed = ""
                     Exit Sub
                 Else
-                    strLastTableAccessed = strTableName
+                    ' Only the key column is loaded here: the next write or read loads the schema
+                    strLastTableAccessed = ""
                 End If
             End If
 
@@ -399,6 +400,7 @@ Class Sync
                 oCmd = New System.Data.SqlServerCe.SqlCeCommand(strSQL, LibraryMaster.Database.dbConnection)
                 oReader = oCmd.ExecuteReader
                 oReader.Read()
+                oReader.Close()
 
                 If oReader.RecordsAffected = 0 Then
                     strException = KEY_DOES_NOT_EXIST & "^" & "" & "^" & strField
@@ -805,6 +807,8 @@ Class Sync
                     ' Problem reading record with the given key
                     strException = KEY_DOES_NOT_EXIST & "^" & exKeyNotFound.ToString & "^" & strField
                     Exit For
+                Finally
+                    oReader.Close()
                 End Try
             Next
 
@@ -949,6 +953,7 @@ Class Sync
 
                 intRecordCounter = intRecordCounter + 1
             End While
+            rdrSourceCursor.Close()
 
             ' Set the output parameter
             intLimit = intRecordCounter
@@ -960,7 +965,7 @@ Class Sync
 
     Private Shared Sub ClearModifiedBits(ByVal strTableName As String, _
             ByVal intLimit As Integer, _
-            ByVal intRecordsCleared As Integer)
+            ByRef intRecordsCleared As Integer)
 
         ' Called after sync is complete and after copying records from the database
         ' to the PDA's main database.  This is done to avoid a potential duplicate
@@ -999,7 +1004,8 @@ Class Sync
                     strLastTableAccessed = ""
                     Exit Sub
                 Else
-                    strLastTableAccessed = strTableName
+                    ' Only the key column is loaded here: the next write or read loads the schema
+                    strLastTableAccessed = ""
                 End If
             End If
 
@@ -1013,17 +1019,18 @@ Class Sync
             While rdrTableSchema.Read()
                 If intRecordCounter >= intLimit And intLimit <> 0 Then Exit While
 
-                strFailedKey = CType(rdrTableSchema.Item(0), String)
+                strFailedKey = CType(rdrTableSchema.Item(strKeyColumnName), String)
                 ' Reset the modified bit to 0 (for false)
                 cmdUpdateCommand = LibraryMaster.Database.dbConnection.CreateCommand
                 cmdUpdateCommand.CommandText = "UPDATE " & strTableName & " SET " & _
                         "Modified" & "=0" & " WHERE " & strKeyColumnName & _
                         "=@KeyValue"
-                cmdUpdateCommand.Parameters.AddWithValue("@KeyValue", rdrTableSchema.Item(0))
+                cmdUpdateCommand.Parameters.AddWithValue("@KeyValue", rdrTableSchema.Item(strKeyColumnName))
                 cmdUpdateCommand.ExecuteNonQuery()
 
                 intRecordCounter = intRecordCounter + 1
             End While
+            rdrTableSchema.Close()
 
             intRecordsCleared = intRecordCounter
         Catch ex As Exception
@@ -1180,6 +1187,7 @@ Class Sync
             strKeyColumnName = LibraryMaster.Database.GetKeyColumnName(strTableName)
             ' If there is no defined key field, throw an error
             If strKeyColumnName = Nothing Then
+                cdrTableSchema.Close()
                 strException = DB_DOES_NOT_EXIST & "^" & "" & "^" & strFailedKey
                 GetTableSchema = False
                 Exit Function
@@ -1289,6 +1297,7 @@ Class Sync
                 ReDim Preserve strColDataType(intColumnCounter)
                 ReDim Preserve strColMaxLength(intColumnCounter)
             End While
+            cdrTableSchema.Close()
 
             '*-------------------------------------------------------------------*
             '* Sort all type-specific arrays                          **
@@ -1427,7 +1436,7 @@ Class Sync
                 Case "CLEARMODIFIEDBITS"
                     ClearModifiedBits(CType(aParam(0), String), _
                             CType(aParam(1), Integer), _
-                            CType(aParam(2), Integer))
+                            aParam(2))
                 Case "DELETERECORDS"
                     DeleteRecords(CType(aParam(0), String), _
                             CType(aParam(1), String))
