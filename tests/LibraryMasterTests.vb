@@ -107,6 +107,7 @@ Public Class LibraryMasterTests
     <InlineData("1.5", "90")>
     <InlineData("1:30", "90")>
     <InlineData("-1.5", "-90")>
+    <InlineData("-1:30", "-90")>
     <InlineData("2:", "120")>
     <InlineData(".", "0")>
     <InlineData("12345", "0")>
@@ -123,6 +124,7 @@ Public Class LibraryMasterTests
     <InlineData("65", "1.08", "1:05")>
     <InlineData("120", "2.00", "2:00")>
     <InlineData("-90", "-1.50", "-1:30")>
+    <InlineData("65.4", "1.09", "1:05")>
     <InlineData("abc", "0.00", "0:00")>
     Public Sub MinutesAreShownAsDecimalHoursAndAsClockTime(ByVal strMinutes As String, ByVal strDecimal As String, ByVal strClock As String)
         Dim objMask As New FieldMask

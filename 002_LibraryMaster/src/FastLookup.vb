@@ -452,6 +452,7 @@ Public Class FastLookup
                 End If
                 dbDataRows.Add(dbDataRow)
             End While
+            objReader.Close()
 
             ' Set column widths
             Dim stringWidth As SizeF
@@ -480,12 +481,14 @@ Public Class FastLookup
                 stringWidth = g.MeasureString(maxChars4 & "  ", grdLookup.Font)
                 m_ColumnStyle4.Width = Convert.ToInt32(Math.Ceiling(stringWidth.Width))
             End If
+            g.Dispose()
 
             grdLookup.DataSource = dbDataRows
             grdLookup.Refresh()
-            blnLoadingLookup = False
         Catch Ex As Exception
             MsgBox("Unable to load the data.", MsgBoxStyle.Critical)
+        Finally
+            blnLoadingLookup = False
         End Try
     End Sub
 
@@ -615,6 +618,8 @@ Public Class FastLookup
 
     Public Sub SortByIndexChanged()
         ' Changing the sort column always restarts in ascending order.
+        ' Clearing the list leaves no entry selected, and then there is no column to sort by.
+        If cboSortBy.SelectedIndex = -1 Then Exit Sub
         DbSortByColumnName = strSortByColNamesArr(cboSortBy.SelectedIndex)
         picSortOrderDesc.Visible = False
         picSortOrderAsc.Visible = True

@@ -115,6 +115,9 @@ ErrHandler:
                     ConvertUnitsToMinutes = "0"
                     Exit Function
                 End If
+                ' The separators are found again in the text without its sign.
+                intDec = InStr(1, strTime, ".")
+                intColon = InStr(1, strTime, ":")
             End If
             ' See if decimal
             If intDec = 0 And intColon = 0 Then
@@ -239,11 +242,13 @@ ErrHandler:
                     FormatUnitsClock = aString
                     Exit Function
                 End If
-                strhours = CStr(Int(CDbl(strTime)))
-                fraction = CDbl(strTime) * 60
+                ' Minutes with a fraction, e.g. "65.4": 1 hour, and the hour's fraction 0.09 times
+                ' 60 gives 5 minutes.
+                strhours = CStr(Int(CDbl(strTime) / 60))
+                fraction = CDbl(strTime) / 60
                 intDec = InStr(1, CStr(fraction), ".")
                 If intDec > 0 Then
-                    intPart = CInt(Mid(CStr(fraction), intDec))
+                    intPart = CDbl(Mid(CStr(fraction), intDec)) * 60
                 End If
                 fraction = System.Convert.ToDouble(System.Math.Round(intPart))
             End If

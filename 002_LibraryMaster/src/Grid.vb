@@ -83,6 +83,7 @@ Public Class Grid
             End If
         Next
 
+        aGraphics.Dispose()
         GetLongestField = maxWidth + due
     End Function
     ''' <summary>

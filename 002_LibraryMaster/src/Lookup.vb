@@ -432,10 +432,10 @@ Public Class Lookup
             End Try
 
             grdLookup.Visible = True
-            blnLoadingLookup = False
         Catch ex As Exception
             MsgBox("Unable to load the data.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
         Finally
+            blnLoadingLookup = False
             Cursor.Current = Cursors.Default
         End Try
     End Sub
@@ -502,6 +502,8 @@ Public Class Lookup
 
     Public Sub SortByIndexChanged()
         ' Changing the column always restarts in ascending order.
+        ' Clearing the list leaves no entry selected, and then there is no column to sort by.
+        If cboSortBy.SelectedIndex = -1 Then Exit Sub
         DbSortByColumnName = strSortByColNamesArr(cboSortBy.SelectedIndex)
         picSortOrderDesc.Visible = False
         picSortOrderAsc.Visible = True

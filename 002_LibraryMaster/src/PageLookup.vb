@@ -410,6 +410,7 @@ Public Class PageLookup
             commandCount = New SqlCeCommand(strCommand, Database.dbConnection)
             ' The reader stays open after this method returns; LoadPage pulls further rows from it
             ' as pages are requested.
+            If Not m_DataReader Is Nothing Then m_DataReader.Close()
             m_DataReader = commandCount.ExecuteReader
             blnLoadingLookup = False
 
@@ -425,6 +426,7 @@ Public Class PageLookup
             MsgBox(ex.Message)
             MsgBox("Unable to load the data.", MsgBoxStyle.Critical)
         Finally
+            blnLoadingLookup = False
             Cursor.Current = Cursors.Default
         End Try
     End Sub
@@ -551,6 +553,7 @@ Public Class PageLookup
                 m_ColumnStyle4.Width = Convert.ToInt32(Math.Ceiling(sizeF.Width))
             End If
         End If
+        mainForm.Dispose()
 
         '************************************************************************
         'Finally: Populate the data
@@ -718,6 +721,8 @@ Public Class PageLookup
     End Sub
 
     Public Sub SortByIndexChanged()
+        ' Clearing the list leaves no entry selected, and then there is no column to sort by.
+        If cboSortBy.SelectedIndex = -1 Then Exit Sub
         DbSortByColumnName = strSortByColNamesArr(cboSortBy.SelectedIndex)
 
         ' Picking a sort column always restarts in ascending order, so the icon is reset to match.

@@ -179,8 +179,8 @@ Public Class Sync
         End Try
 
         ' Retrieve the default sync option from the Table
+        Dim rd As SqlCeDataReader
         Try
-            Dim rd As SqlCeDataReader
             Dim strGetOptions As String
             strGetOptions = "SELECT * FROM SyncOptions_HTLM WHERE AAAAAAAAAA=?"
 
@@ -191,18 +191,18 @@ Public Class Sync
             rd = cmdGetOptions.ExecuteReader()
 
             ' If no row exists, Read returns False and the next line throws. The Catch then shows
-            ' the message and hides the form.
+            ' the message and hides the form, and Finally closes the reader.
             rd.Read()
 
             strOptDfltSyncOption = CInt(rd("SyncOption"))
-
-            rd.Close()
 
         Catch exc As Exception
             MsgBox("Unable to access Sync Options table.", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical)
             Me.Hide()
             Exit Sub
 
+        Finally
+            If Not rd Is Nothing Then rd.Close()
         End Try
 
         'find out mas caption
