@@ -113,6 +113,19 @@ Public Class TimekeeperTests
         Assert.Equal({"XYZ Customer True"}, lstSeen)
     End Sub
 
+    <Fact>
+    Public Sub ACompanyWithoutTheUsersEmployeeEndsTimekeeper()
+        SyncedDevice()
+        Execute("DELETE FROM XYZ_Employee_TmKp")
+        Dim blnEnded As Boolean
+        Dim lstTexts As List(Of String) = OnEntryList(Sub(frm)
+                                                          Member(Of ComboBox)(frm, "cboCompany").Text = "XYZ"
+                                                          blnEnded = frm.IsDisposed
+                                                      End Sub)
+        Assert.Equal({"Invalid remote user-employee link. Please perform a synchronization."}, lstTexts)
+        Assert.True(blnEnded)
+    End Sub
+
     ''' <summary>Leaves the text box as a tap elsewhere does.</summary>
     Private Shared Sub Leave(ByVal txt As TextBox)
         Raise(txt, "OnLostFocus", EventArgs.Empty)
@@ -192,7 +205,7 @@ Public Class TimekeeperTests
         Dim lstSeen As New List(Of String)
         Dim lstTexts As List(Of String) = OnEntryList(
             Sub(frm)
-                AddEntries(frm, "('ACME', '', 'CONSULT', '2026-03-01', 'B', 'N', 60, 0, 0, '', 'T', 0), ('BETA', '', 'CONSULT', '2026-03-02', 'B', 'N', 60, 0, 0, '', 'T', 0), " &
+                AddEntries(frm, "('ACME', '', 'CONSULT', '2026-03-01', 'B', 'N', 60, 0, 0, '', 'T', 0), ('BETA', '', 'CONSULT', '2026-03-02', 'D', 'N', 60, 0, 0, '', 'T', 0), " &
                                 "('CHARITY', '', 'CONSULT', '2026-03-03', 'N', 'N', 30, 0, 0, '', 'T', 0)")
                 Dim grd As DataGrid = Member(Of DataGrid)(frm, "grdEntryList")
                 Tap(grd, 1)
@@ -206,6 +219,8 @@ Public Class TimekeeperTests
                 Dim txtHours As TextBox = Member(Of TextBox)(frmDetail, "txtHours")
                 txtHours.Text = "2.5"
                 Leave(txtHours)
+                Click(Member(Of PictureBox)(frmDetail, "picNextRec"))
+                lstSeen.Add(frmDetail.Text & " " & txtCustomer.Text & " " & txtHours.Text)
                 Click(Member(Of Button)(frmDetail, "btnAccept"))
                 lstSeen.Add("list shown " & frm.Visible)
 
@@ -215,12 +230,12 @@ Public Class TimekeeperTests
                 Tap(grd, 0)
                 Click(Member(Of Button)(frmDetail, "btnDelete"))
                 lstSeen.Add("list " & String.Join(",", GridRows(grd, 3)))
-            End Sub, "Yes")
-        Assert.Equal({"Delete this Entry?"}, lstTexts)
+            End Sub, "Cancel,Yes")
+        Assert.Equal({"Do you want to save changes?", "Delete this Entry?"}, lstTexts)
         Assert.Equal({"2 of 3 (ABC) BETA", "1 of 3 (ABC) ACME", "2 of 3 (ABC) BETA", "3 of 3 (ABC) CHARITY", "3 of 3 (ABC) CHARITY", "2 of 3 (ABC) BETA",
-                      "list shown True", "list BETA,CHARITY"}, lstSeen)
+                      "2 of 3 (ABC) BETA 2.50", "list shown True", "list BETA,CHARITY"}, lstSeen)
         Database.OpenDatabase()
-        Assert.Equal(150.0, Scalar("SELECT Units FROM ABC_Detail_TmKp WHERE CustomerCode = 'BETA'"))
+        Assert.Equal("D 150.0", Scalar("SELECT BillingOption || ' ' || Units FROM ABC_Detail_TmKp WHERE CustomerCode = 'BETA'"))
     End Sub
 
     <Fact>

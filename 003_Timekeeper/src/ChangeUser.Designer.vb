@@ -3,6 +3,7 @@ Partial Class ChangeUser
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then iplSIP.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

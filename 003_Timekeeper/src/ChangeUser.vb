@@ -58,6 +58,7 @@ Public Class ChangeUser
             strPassword = dbReader("Password")
             dbReader.Close()
         Catch ex As Exception
+            If Not dbReader Is Nothing Then dbReader.Close()
             blnHasRecords = False
         End Try
         Dim dbExecuteCommand As SqlCeCommand

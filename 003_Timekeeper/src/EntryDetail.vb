@@ -186,6 +186,7 @@ Public Class EntryDetail
                 objReader = objCommand.ExecuteReader
                 objReader.Read()
                 strUnitOfMeasure = Trim(objReader.Item("UnitOfMeasure"))
+                objReader.Close()
 
             Catch ex As Exception
 
@@ -270,11 +271,12 @@ Public Class EntryDetail
                     blnBrowseRec = False
                 Case MsgBoxResult.Cancel
                     ' With no rows in the list there is nothing to browse to, so the user returns
-                    ' to the list.
+                    ' to the list. Otherwise the user stays on this record with the edits.
                     If EntryList.gintTotRows = 0 Then
                         CancelClick()
                         Exit Sub
                     End If
+                    blnBrowseRec = False
             End Select
         End If
 
@@ -410,6 +412,8 @@ Public Class EntryDetail
                     SetBillingOptionAndReimbursable()
 
                     Return False
+                Finally
+                    If Not objReader Is Nothing Then objReader.Close()
                 End Try
                 objReader.Close()
             End If
@@ -446,6 +450,8 @@ Public Class EntryDetail
                     txtProject.Text = ""
                     txtProject.Focus()
                     Return False
+                Finally
+                    If Not objReader Is Nothing Then objReader.Close()
                 End Try
             End If
         End If
@@ -564,6 +570,8 @@ Public Class EntryDetail
                     SetBillingOptionAndReimbursable()
 
                     Return False
+                Finally
+                    If Not objReader Is Nothing Then objReader.Close()
                 End Try
 
             End If
@@ -600,7 +608,8 @@ Public Class EntryDetail
             objReaderAct = objCommand.ExecuteReader
 
             objReaderAct.Read()
-            gstrBillingOption = objReaderAct.Item("BillingOption")
+            ' Only a locked activity replaces the entry's billing option with its own.
+            If objReaderAct.Item("LockBillingOption") = "Y" Then gstrBillingOption = objReaderAct.Item("BillingOption")
             strLockBillingOption = objReaderAct.Item("LockBillingOption")
             strReimbursable = objReaderAct.Item("Reimbursable")
         Catch ex As Exception
@@ -748,7 +757,10 @@ Public Class EntryDetail
                 Try
                     objCommand.ExecuteNonQuery()
                 Catch ex As Exception
+                    ' The form stays on the record with the user's input, and a browse stops.
                     MsgBox("Unable to save the record.", MsgBoxStyle.Critical)
+                    blnBrowseRec = False
+                    Exit Sub
                 End Try
 
                 blnRecChanged = False

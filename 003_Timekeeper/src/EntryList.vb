@@ -46,9 +46,9 @@ Public Class EntryList
 
     Private Sub GetEmployee()
         'TK1.1.45: changed resource from Company to Employee + User
+        Dim objSqlCeDataReader As SqlCeDataReader
         Try
             Dim objSqlCeCmd As SqlCeCommand
-            Dim objSqlCeDataReader As SqlCeDataReader
             Dim sqlString As String
             sqlString = "SELECT * FROM " & gstrCompany & "_Employee_TmKp WHERE RemoteUser = ?"
             objSqlCeCmd = New SqlCeCommand(sqlString, dbConnection)
@@ -70,6 +70,7 @@ Public Class EntryList
             objSqlCeDataReader.Close()
 
         Catch ex As Exception
+            If Not objSqlCeDataReader Is Nothing Then objSqlCeDataReader.Close()
             MsgBox("Unable to access Employee table. Please perform a synchronization.", 16)
             gblnExitApplication = True
             Exit Sub
@@ -281,6 +282,8 @@ Public Class EntryList
         'Exit the following if the dataset is currently being loaded.
         If blnLoadingList = False Then
             LoadEntryList()
+            ' A company that cannot be loaded ends the application, as it does at start.
+            If gblnExitApplication Then Windows.Forms.Application.ExitThread()
         End If
     End Sub
 
@@ -398,6 +401,7 @@ Public Class EntryList
                 Dim sqlcmd3 As SqlCeCommand = New SqlCeCommand(strSql3, dbConnection)
                 sqldr3 = sqlcmd3.ExecuteReader()
                 sqldr3.Read()
+                sqldr3.Close()
                 ReDim Preserve strCompaniesArr(intTotalCompanies)
                 strCompaniesArr(intTotalCompanies) = sqldr("CompanyCode")
                 intTotalCompanies += 1
@@ -453,7 +457,7 @@ Public Class EntryList
             Next
 
             'Select the last Company that the user was working with.
-            For intCtr = 0 To cboCompany.Items.Count
+            For intCtr = 0 To cboCompany.Items.Count - 1
                 If cboCompany.Items(intCtr) = gstrCompany Then
                     cboCompany.SelectedIndex = intCtr
                     Exit For

@@ -218,19 +218,20 @@ Module MainModule
         'Get user data.
         '***********************************************
         Dim strSelect As String
+        Dim rdrSelect As SqlCeDataReader
         Try
             strSelect = "SELECT * FROM " & TBL_USER _
                 & " WHERE " & gstrUsrTblKeyColumn & "='User'"
             Dim cmdSelect As New SqlCeCommand(strSelect, Database.dbConnection)
-            Dim rdrSelect As SqlCeDataReader = cmdSelect.ExecuteReader
-            ' If no row matches, Read returns False and the Item access throws; the empty Catch
-            ' then leaves both user strings unchanged.
+            rdrSelect = cmdSelect.ExecuteReader
+            ' If no row matches, Read returns False and the Item access throws; the Catch then
+            ' closes the reader and leaves both user strings unchanged.
             rdrSelect.Read()
             gstrCurrentUser = CStr(rdrSelect.Item("RemoteUser"))
             gstrNewUser = CStr(rdrSelect.Item("NewRemoteUser"))
             rdrSelect.Close()
         Catch exe As Exception
-
+            If Not rdrSelect Is Nothing Then rdrSelect.Close()
         End Try
 
         ' A string that is still Nothing compares equal to "", so a missing row counts as no user.
