@@ -159,6 +159,7 @@ Public Class CFSyncTests
     Public Sub CreateTableReportsAnExistingTableAndDeleteTableAMissingOne()
         NewDatabase()
         Run("CREATETABLE", "Trips~,~STRING:Code(5)~,~0")
+        Assert.Null(SyncError())
         Run("CREATETABLE", "Trips~,~STRING:Code(5)~,~0")
         Assert.StartsWith("1002^", SyncError())
         Run("DELETETABLE", "Trips")

@@ -158,7 +158,7 @@ Class Sync
             End Try
 
             Try
-                OpenDatabase()
+                LibraryMaster.Database.OpenDatabase()
             Catch exDBExists As Exception
                 ' Don't report errors resulting from attempting to open a DB that is already open
             End Try
