@@ -408,8 +408,8 @@ Public Class PageLookup
             'Read and load the data
             strCommand = "SELECT " & strColumnsToView & " FROM " & m_DbTableName & strWhereClause & " ORDER BY " & strDbSortByColumnName & " " & strDbSortOrder
             commandCount = New SqlCeCommand(strCommand, Database.dbConnection)
-            ' The reader stays open after this method returns; LoadPage pulls further rows from it
-            ' as pages are requested.
+            ' The previous load's reader is closed. The new one stays open after this method
+            ' returns; LoadPage pulls further rows from it as pages are requested.
             If Not m_DataReader Is Nothing Then m_DataReader.Close()
             m_DataReader = commandCount.ExecuteReader
             blnLoadingLookup = False
