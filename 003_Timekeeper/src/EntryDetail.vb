@@ -415,7 +415,6 @@ Public Class EntryDetail
                 Finally
                     If Not objReader Is Nothing Then objReader.Close()
                 End Try
-                objReader.Close()
             End If
         End If
     End Function
