@@ -29,7 +29,7 @@ Module MainModule
         Try
             objXmlDoc = New System.Xml.XmlTextWriter(strXMLSettingsFile, Nothing)
         Catch ex As Exception
-            MsgBox("Settings file could not be created.", 16)
+            MsgBox("Settings file could not be created.", MsgBoxStyle.Critical)
             Exit Sub
         End Try
         With objXmlDoc
@@ -105,10 +105,10 @@ Module MainModule
             ' On any call failure the command becomes ENDSYNC so the loop in Synchronize stops,
             ' and the parameters carry "1~,~" plus the error message.
             obj(0) = "ENDSYNC"
-            obj(1) = CStr(1) & "~,~" & e2.Message
+            obj(1) = CStr(SYNC_ABORTED) & PRM_DEL & e2.Message
         Catch ex As Exception
             obj(0) = "ENDSYNC"
-            obj(1) = CStr(1) & "~,~" & ex.Message
+            obj(1) = CStr(SYNC_ABORTED) & PRM_DEL & ex.Message
         End Try
         ' Returned values are trimmed before the caller sees them.
         Command = Trim(obj(0))
@@ -183,7 +183,7 @@ Module MainModule
             Windows.Forms.Application.DoEvents()
             strDeviceID = LibraryMaster.DeviceRegistry.GetRegistryKey(LibraryMaster.DeviceRegistry.HKEY_CURRENT_USER, "Software\VB and VBA Program Settings\{0F8739B5-0704-4696-B1E5-D8E412DF9EB6}\72847677", "1007368")
             If strDeviceID = "" Then
-                MsgBox("This device has not been activated to synchronize with MAS 90 or MAS 200. Please activate this device via the Install PDA Application wizard.", 16)
+                MsgBox("This device has not been activated to synchronize with MAS 90 or MAS 200. Please activate this device via the Install PDA Application wizard.", MsgBoxStyle.Critical)
                 Windows.Forms.Application.Exit()
                 Exit Sub
             End If

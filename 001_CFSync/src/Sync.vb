@@ -77,7 +77,7 @@ Class Sync
                 DisplayProgress("Synchronizing " + strAppName, False)
             End If
         Catch ex As Exception
-            strException = SYNC_NOT_INITIALIZED & "^" & ex.ToString & "^" & strFailedKey
+            strException = SYNC_NOT_INITIALIZED & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -137,14 +137,14 @@ Class Sync
             '* Perform validations on strTableName and strDefinition          **
             '*-------------------------------------------------------------------*
             If Len(strTableName) > 32 Then
-                strException = INVALID_DATABASE & "^" & "Table name " & _
-                    strTableName & " is too long." & "^" & strFailedKey
+                strException = INVALID_DATABASE & ERR_DEL & "Table name " & _
+                    strTableName & " is too long." & ERR_DEL & strFailedKey
                 Exit Sub
             End If
 
             If InStr(strTableName, "-") <> 0 Then
-                strException = INVALID_DATABASE & "^" & "Hyphens are not allowed in table names." & _
-                    "^" & strFailedKey
+                strException = INVALID_DATABASE & ERR_DEL & "Hyphens are not allowed in table names." & _
+                    ERR_DEL & strFailedKey
                 Exit Sub
             End If
 
@@ -183,17 +183,17 @@ Class Sync
                     ' Skip blank records
                 Else
                     ' Get string field description
-                    strFieldDesc = Mid(strCurRecord, InStr(strCurRecord, ":") + Len(":"))
+                    strFieldDesc = Mid(strCurRecord, InStr(strCurRecord, TYPE_DEL) + Len(TYPE_DEL))
 
                     ' Perform validations on column name
                     If InStr(strFieldDesc, "-") <> 0 Then   ' Reserved word
-                        strException = INVALID_DATABASE & "^" & "Hyphens are not " & _
-                            "allowed in column names." & "^" & strFailedKey
+                        strException = INVALID_DATABASE & ERR_DEL & "Hyphens are not " & _
+                            "allowed in column names." & ERR_DEL & strFailedKey
                         Exit Sub
                     End If
 
                     ' Get the data type keyword
-                    strColumnName = Mid(strCurRecord, 1, InStr(strCurRecord, ":") - 1)
+                    strColumnName = Mid(strCurRecord, 1, InStr(strCurRecord, TYPE_DEL) - 1)
 
                     strPrimaryKey = Nothing
 
@@ -226,8 +226,8 @@ Class Sync
                             End If
 
                             If strFldSize = Nothing Then
-                                strException = INVALID_DATABASE & "^" & "No field size specified." & _
-                                "^" & strFailedKey
+                                strException = INVALID_DATABASE & ERR_DEL & "No field size specified." & _
+                                ERR_DEL & strFailedKey
                                 Exit Sub
                             End If
 
@@ -269,9 +269,9 @@ Class Sync
                                 End If
                             End If
                         Case Else
-                            strException = INVALID_DATABASE & "^" & _
+                            strException = INVALID_DATABASE & ERR_DEL & _
                                 "Unsupported data type " & _
-                                strColumnName & "." & "^" & strFailedKey
+                                strColumnName & "." & ERR_DEL & strFailedKey
                             Exit Sub
                     End Select
 
@@ -296,7 +296,7 @@ Class Sync
             Try
                 cmdCreateTable.ExecuteNonQuery()
             Catch exError As Exception
-                strException = DB_ALREADY_EXIST & "^" & exError.ToString & "^" & strFailedKey
+                strException = DB_ALREADY_EXIST & ERR_DEL & exError.ToString & ERR_DEL & strFailedKey
             End Try
 
             '*-------------------------------------------------------------------*
@@ -305,7 +305,7 @@ Class Sync
             LibraryMaster.Database.CloseDatabase()
 
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -325,7 +325,7 @@ Class Sync
                 cmd.CommandText = "SELECT * FROM " & strTableName
                 cmd.ExecuteNonQuery()
             Catch exError As Exception
-                strException = DB_DOES_NOT_EXIST & "^" & exError.ToString & "^" & strFailedKey
+                strException = DB_DOES_NOT_EXIST & ERR_DEL & exError.ToString & ERR_DEL & strFailedKey
                 Exit Sub
             End Try
 
@@ -336,7 +336,7 @@ Class Sync
             cmd.ExecuteNonQuery()
 
         Catch exError As Exception
-            strException = DB_NOT_DELETED & "^" & exError.ToString & "^" & strFailedKey
+            strException = DB_NOT_DELETED & ERR_DEL & exError.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -403,12 +403,12 @@ Class Sync
                 oReader.Close()
 
                 If oReader.RecordsAffected = 0 Then
-                    strException = KEY_DOES_NOT_EXIST & "^" & "" & "^" & strField
+                    strException = KEY_DOES_NOT_EXIST & ERR_DEL & "" & ERR_DEL & strField
                     Exit Sub
                 End If
             Next
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -524,7 +524,7 @@ Class Sync
                         '* If we've run out of fields in strColName (due to the NEW modified *
                         '* field added in the connectivity DLL) reset the array      
                         '*-------------------------------------------------------------------*
-                        If strColName(intArrIndex) = Nothing Or strColName(intArrIndex) = "Modified" Then
+                        If strColName(intArrIndex) = Nothing Or strColName(intArrIndex) = LibraryMaster.Database.MODIFIED_COL_NAME Then
                             intArrIndex = 0
                         End If
 
@@ -583,7 +583,7 @@ Class Sync
                         '* Get data type of this field in the table's structure           **
                         '*                                               **
                         '*-------------------------------------------------------------------*
-                        If strColName(intRecordNumber) = "Modified" Then
+                        If strColName(intRecordNumber) = LibraryMaster.Database.MODIFIED_COL_NAME Then
                             strValueType = "N"
                             strCurFldValue = CType("0", Byte)
                         Else
@@ -676,7 +676,7 @@ Class Sync
             Next
 
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -759,7 +759,7 @@ Class Sync
                         ' Get records
                         For intArrIndex = 0 To (oReader.FieldCount - 1)
                             ' Skip the modified field
-                            If strColName(intArrIndex) <> "Modified" Then
+                            If strColName(intArrIndex) <> LibraryMaster.Database.MODIFIED_COL_NAME Then
                                 strCurField = oReader(intArrIndex)
 
                                 ' Convert date to US format for use in SQL statements
@@ -805,7 +805,7 @@ Class Sync
                 Catch exKeyNotFound As Exception
                     strRecords = Nothing
                     ' Problem reading record with the given key
-                    strException = KEY_DOES_NOT_EXIST & "^" & exKeyNotFound.ToString & "^" & strField
+                    strException = KEY_DOES_NOT_EXIST & ERR_DEL & exKeyNotFound.ToString & ERR_DEL & strField
                     Exit For
                 Finally
                     oReader.Close()
@@ -814,7 +814,7 @@ Class Sync
 
         Catch ex As Exception
             strRecords = Nothing
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -876,7 +876,7 @@ Class Sync
             strRecords = ""
 
             strSQL = "SELECT * FROM " & strTableName & _
-                     " WHERE " & "Modified" & "=1 ORDER BY " & strKeyColumnName & _
+                     " WHERE " & LibraryMaster.Database.MODIFIED_COL_NAME & "=1 ORDER BY " & strKeyColumnName & _
                      " ASC"
 
             cmd = New System.Data.SqlServerCe.SqlCeCommand(strSQL, LibraryMaster.Database.dbConnection)
@@ -896,7 +896,7 @@ Class Sync
                     '* Only return this field if it's not the modified field
                     '*                                               **
                     '*-------------------------------------------------------------------*
-                    If strColName(intArrIndex) <> "Modified" Then
+                    If strColName(intArrIndex) <> LibraryMaster.Database.MODIFIED_COL_NAME Then
                         strField = rdrSourceCursor(intArrIndex)
 
                         ' Convert date to US format for use in SQL statements
@@ -959,7 +959,7 @@ Class Sync
             intLimit = intRecordCounter
         Catch ex As Exception
             strRecords = Nothing
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -1010,7 +1010,7 @@ Class Sync
             End If
 
             strSQL = "SELECT * FROM " & strTableName & _
-                     " WHERE " & "Modified" & "=1 ORDER BY " & strKeyColumnName & _
+                     " WHERE " & LibraryMaster.Database.MODIFIED_COL_NAME & "=1 ORDER BY " & strKeyColumnName & _
                      " ASC"
 
             cmd = New System.Data.SqlServerCe.SqlCeCommand(strSQL, LibraryMaster.Database.dbConnection)
@@ -1023,7 +1023,7 @@ Class Sync
                 ' Reset the modified bit to 0 (for false)
                 cmdUpdateCommand = LibraryMaster.Database.dbConnection.CreateCommand
                 cmdUpdateCommand.CommandText = "UPDATE " & strTableName & " SET " & _
-                        "Modified" & "=0" & " WHERE " & strKeyColumnName & _
+                        LibraryMaster.Database.MODIFIED_COL_NAME & "=0" & " WHERE " & strKeyColumnName & _
                         "=@KeyValue"
                 cmdUpdateCommand.Parameters.AddWithValue("@KeyValue", rdrTableSchema.Item(strKeyColumnName))
                 cmdUpdateCommand.ExecuteNonQuery()
@@ -1034,7 +1034,7 @@ Class Sync
 
             intRecordsCleared = intRecordCounter
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -1076,7 +1076,7 @@ Class Sync
             End While
             fsSyncLogInput.Close()
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & ex.ToString & "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -1188,7 +1188,7 @@ Class Sync
             ' If there is no defined key field, throw an error
             If strKeyColumnName = Nothing Then
                 cdrTableSchema.Close()
-                strException = DB_DOES_NOT_EXIST & "^" & "" & "^" & strFailedKey
+                strException = DB_DOES_NOT_EXIST & ERR_DEL & "" & ERR_DEL & strFailedKey
                 GetTableSchema = False
                 Exit Function
             End If
@@ -1218,7 +1218,7 @@ Class Sync
                 '* Init new array elements                               **
                 '*                                               **
                 '*-------------------------------------------------------------------*
-                If strColName(intColumnCounter) = "Modified" Then
+                If strColName(intColumnCounter) = LibraryMaster.Database.MODIFIED_COL_NAME Then
                     'We will skip the updating of the arrays
                 Else
                     Select Case strColDataType(intColumnCounter)
@@ -1327,7 +1327,7 @@ Class Sync
             '*                                               **
             '*-------------------------------------------------------------------*
             For intColumnCounter = LBound(strColName) To (UBound(strColName) - 1)
-                If strColName(intColumnCounter) <> "Modified" Then
+                If strColName(intColumnCounter) <> LibraryMaster.Database.MODIFIED_COL_NAME Then
                     For intCount = LBound(strAllTypesArr) To UBound(strAllTypesArr)
                         If strAllTypesArr(intCount) = strColName(intColumnCounter) Then
                             ReDim Preserve intOrderArr(intColumnCounter)
@@ -1349,9 +1349,9 @@ Class Sync
         Catch ex As Exception
             ' Table is corrupt or doesn't exist
             If blnTableIsCorrupt = True Then
-                strException = SCHEMA_NOT_CREATED & "^" & ex.ToString & "^" & strFailedKey
+                strException = SCHEMA_NOT_CREATED & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
             Else
-                strException = DB_DOES_NOT_EXIST & "^" & ex.ToString & "^" & strFailedKey
+                strException = DB_DOES_NOT_EXIST & ERR_DEL & ex.ToString & ERR_DEL & strFailedKey
             End If
             GetTableSchema = False
             Exit Function
@@ -1373,8 +1373,8 @@ Class Sync
         Try
             LibraryMaster.Database.OpenDatabase()
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & "Unable to open the database." & _
-                "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & "Unable to open the database." & _
+                ERR_DEL & strFailedKey
         End Try
     End Sub
 
@@ -1392,8 +1392,8 @@ Class Sync
         Try
             LibraryMaster.Database.CloseDatabase()
         Catch ex As Exception
-            strException = UNKNOWN_ERROR & "^" & "Unable to close the database." & _
-                "^" & strFailedKey
+            strException = UNKNOWN_ERROR & ERR_DEL & "Unable to close the database." & _
+                ERR_DEL & strFailedKey
         End Try
     End Sub
 

@@ -36,7 +36,7 @@ Public Class Lookup
 
     Private strDbName As String
     Private strDbTableName As String
-    Private strDbColumnNames(4) As String
+    Private strDbColumnNames(NUM_OF_COLUMNS) As String
     Private strDbSortByColumnName As String
     Private strDbWhereClause As String
     Private strDbSortOrder As String
@@ -55,7 +55,7 @@ Public Class Lookup
     ''' <summary>
     ''' The list index maps to a database column name. This array holds at most six sort entries.
     ''' </summary>
-    Private strSortByColNamesArr(5) As String
+    Private strSortByColNamesArr(NUM_OF_COLUMNS + 1) As String
     Private MultiKeyColumns(NUM_OF_COLUMNS - 1) As Integer
     Private myTextBox As TextBox
 

@@ -33,7 +33,7 @@ Public Class PageLookup
     Private m_MainArrayList As ArrayList = Nothing
 
     'Database search variables
-    Private strDbColumnNames(4) As String                       'Columns to be selected
+    Private strDbColumnNames(NUM_OF_COLUMNS) As String                       'Columns to be selected
     Private strDbSortByColumnName As String                     'Column by which the data will be sorted
     Private strDbWhereClause As String                          'Where clause for all sql q-criteria
     Private strDbSortOrder As String                            'If sort order is Ascending or Descending ?
@@ -50,7 +50,7 @@ Public Class PageLookup
     ''' <summary>
     ''' 1-based grid column numbers of the composite key; zero marks an unused slot.
     ''' </summary>
-    Private MultiKeyColumns(3) As Integer
+    Private MultiKeyColumns(NUM_OF_COLUMNS - 1) As Integer
     Private myTextBox As TextBox
 
     'SQL variables
@@ -61,7 +61,7 @@ Public Class PageLookup
     Private strSearchText As String
     Private intCtr As Integer
     Private blnLoadingLookup As Boolean
-    Private strSortByColNamesArr(5) As String
+    Private strSortByColNamesArr(NUM_OF_COLUMNS + 1) As String
 
     'About variables
     Private aboutFrm As New About

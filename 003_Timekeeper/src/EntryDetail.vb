@@ -61,7 +61,7 @@ Public Class EntryDetail
 
         'Initialize the Customer Lookup
         With frmCstLookup
-            .DbName = "mas90"
+            .DbName = DATABASE_NAME
             ' Lookup tables are per company, so these names change when gstrCompany does.
             .DbTableName = EntryList.gstrCompany & "_Customer_TmKp"
             .DbColumnName1 = "CustomerCode"
@@ -80,7 +80,7 @@ Public Class EntryDetail
 
         'Initialize the Project Lookup
         With frmPrjLookup
-            .DbName = "mas90"
+            .DbName = DATABASE_NAME
             .DbTableName = EntryList.gstrCompany & "_Project_TmKp"
             .DbColumnName1 = "ProjectCode"
             .DbColumnName2 = "Description"
@@ -96,7 +96,7 @@ Public Class EntryDetail
 
         'Initialize the Activity Lookup
         With frmActLookup
-            .DbName = "mas90"
+            .DbName = DATABASE_NAME
             .DbTableName = EntryList.gstrCompany & "_Activity_TmKp"
             .DbColumnName1 = "ActivityCode"
             .DbColumnName2 = "Description"
@@ -941,7 +941,7 @@ Public Class EntryDetail
         End If
     End Sub
     Private Sub txtHours_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtHours.LostFocus
-        objFldMask.SetMask(4, 2)
+        objFldMask.SetMask(HOURS_DIGITS, HOURS_DECIMAL)
         ' gdblUnits holds the value ConvertUnitsToMinutes returns, redisplayed in clock or decimal
         ' form according to gstrEOptTimeEntryFormat.
         gdblUnits = objFldMask.ConvertUnitsToMinutes(txtHours.Text)
@@ -956,7 +956,7 @@ Public Class EntryDetail
         scrScrollBar.Value = 80
     End Sub
     Private Sub txtUnits_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUnits.TextChanged
-        objFldMask.SetMask(5, 3)
+        objFldMask.SetMask(UNITS_DIGITS, UNITS_DECIMAL)
         ' The mask is checked on each keystroke, not only on leaving the box.
         objFldMask.VerifyMask(txtUnits)
         If blnLoadingDetail = False Then
@@ -982,7 +982,7 @@ Public Class EntryDetail
         scrScrollBar.Value = 80
     End Sub
     Private Sub txtRate_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRate.TextChanged
-        objFldMask.SetMask(5, 3)
+        objFldMask.SetMask(UNITS_DIGITS, UNITS_DECIMAL)
         objFldMask.VerifyMask(txtRate)
 
         If blnLoadingDetail = False Then

@@ -60,7 +60,7 @@ Public Class EntryList
                 If objSqlCeDataReader("EmployeeCode") <> Nothing Then
                 End If
             Catch ex As Exception
-                MsgBox("Invalid remote user-employee link. Please perform a synchronization.", 16)
+                MsgBox("Invalid remote user-employee link. Please perform a synchronization.", MsgBoxStyle.Critical)
                 gblnExitApplication = True
                 objSqlCeDataReader.Close()
                 Exit Sub
@@ -71,7 +71,7 @@ Public Class EntryList
 
         Catch ex As Exception
             If Not objSqlCeDataReader Is Nothing Then objSqlCeDataReader.Close()
-            MsgBox("Unable to access Employee table. Please perform a synchronization.", 16)
+            MsgBox("Unable to access Employee table. Please perform a synchronization.", MsgBoxStyle.Critical)
             gblnExitApplication = True
             Exit Sub
         End Try
@@ -94,7 +94,7 @@ Public Class EntryList
             objSqlCeDataReader.Close()
 
         Catch ex As Exception
-            MsgBox("Unable to access Options table. Please perform a synchronization.", 16)
+            MsgBox("Unable to access Options table. Please perform a synchronization.", MsgBoxStyle.Critical)
             gblnExitApplication = True
             Exit Sub
         End Try
@@ -155,7 +155,7 @@ Public Class EntryList
 
             strPrevCompany = gstrCompany
             With frmSync
-                .ModCreatorCode = "TmKp"
+                .ModCreatorCode = TK_CREATOR_CODE
                 .CompanyCode = gstrCompany
             End With
 
@@ -315,7 +315,7 @@ Public Class EntryList
                     .ExecuteNonQuery()
                 End With
             Catch ex2 As Exception
-                MsgBox("Unable to create User Profile table.", 16)
+                MsgBox("Unable to create User Profile table.", MsgBoxStyle.Critical)
                 Return False
             End Try
         End Try
@@ -336,14 +336,14 @@ Public Class EntryList
                 Try
                     gstrCompany = strCompaniesArr(0)
                 Catch ex As Exception
-                    MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
+                    MsgBox("Please perform a synchronization operation before using Timekeeper.", MsgBoxStyle.Critical)
                     Return False
                 End Try
             End If
             UpdateUserProfile()
             Return True
         Catch ex As Exception
-            MsgBox("Unable to access User Profile table.", 16)
+            MsgBox("Unable to access User Profile table.", MsgBoxStyle.Critical)
             Return False
         End Try
     End Function
@@ -366,7 +366,7 @@ Public Class EntryList
             Try
                 .ExecuteNonQuery()
             Catch ex As Exception
-                MsgBox("Unable to update User Profile.", 16)
+                MsgBox("Unable to update User Profile.", MsgBoxStyle.Critical)
             End Try
         End With
     End Sub
@@ -384,7 +384,7 @@ Public Class EntryList
         Try
             OpenDatabase()
         Catch ex As Exception
-            MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
+            MsgBox("Please perform a synchronization operation before using Timekeeper.", MsgBoxStyle.Critical)
             Windows.Forms.Application.ExitThread()
             Exit Sub
         End Try
@@ -414,10 +414,10 @@ Public Class EntryList
                     Try
                         Dim sqlcmdDetailCreate As SqlCeCommand = dbConnection.CreateCommand()
                         'TK1.0.6: include Modified column in Detail table
-                        sqlcmdDetailCreate.CommandText = "CREATE TABLE " & sqldr("CompanyCode") & "_Detail_TmKp(AAAAAAAAAAAAAAAAAAAAAAAAAAAAAA int IDENTITY(0,1) PRIMARY KEY, CustomerCode nvarchar(30), ProjectCode nvarchar(30), ActivityCode nvarchar(30), WIPDate datetime, BillingOption nvarchar(1), Reimbursable nvarchar(1), Units float, BillingRate float, Amount float, Notes ntext, Type nvarchar(1), " & "Modified" & " " & "bit" & ")"
+                        sqlcmdDetailCreate.CommandText = "CREATE TABLE " & sqldr("CompanyCode") & "_Detail_TmKp(AAAAAAAAAAAAAAAAAAAAAAAAAAAAAA int IDENTITY(0,1) PRIMARY KEY, CustomerCode nvarchar(30), ProjectCode nvarchar(30), ActivityCode nvarchar(30), WIPDate datetime, BillingOption nvarchar(1), Reimbursable nvarchar(1), Units float, BillingRate float, Amount float, Notes ntext, Type nvarchar(1), " & MODIFIED_COL_NAME & " " & MODIFIED_COL_TYPE & ")"
                         sqlcmdDetailCreate.ExecuteNonQuery()
                     Catch ex2 As Exception
-                        MsgBox("Unable to create Detail table.", 16)
+                        MsgBox("Unable to create Detail table.", MsgBoxStyle.Critical)
                         Windows.Forms.Application.ExitThread()
                         Exit Sub
                     End Try
@@ -431,7 +431,7 @@ Public Class EntryList
         End If
 
         If intTotalCompanies = 0 Then
-            MsgBox("Please perform a synchronization operation before using Timekeeper.", 16)
+            MsgBox("Please perform a synchronization operation before using Timekeeper.", MsgBoxStyle.Critical)
             Windows.Forms.Application.ExitThread()
             Exit Sub
         End If
@@ -464,7 +464,7 @@ Public Class EntryList
                 End If
             Next
         Catch ex As Exception
-            MsgBox("Unable to load Timekeeper Companies.", 16)
+            MsgBox("Unable to load Timekeeper Companies.", MsgBoxStyle.Critical)
             Windows.Forms.Application.ExitThread()
             Exit Sub
         End Try
@@ -489,7 +489,7 @@ Public Class EntryList
                 End If
             Next
         Catch ex As Exception
-            MsgBox("Unable to set the default Sort By option.", 16)
+            MsgBox("Unable to set the default Sort By option.", MsgBoxStyle.Critical)
         End Try
 
         If gstrOptPostToTB = "Y" Or gstrOptPostToT2 = "Y" Then
