@@ -127,8 +127,8 @@ Class Sync
 
         Dim cmdCreateTable As System.Data.SqlServerCe.SqlCeCommand
         Dim strCreate As String
-        Dim strColumnName, strDataType, strFieldDesc, strPrimaryKey, strFldSize, strCurRecord As String
-        Dim iSingleQuotePos, iEndParenPos As Integer
+        Dim strTypeKeyword, strDataType, strFieldDesc, strPrimaryKey, strFldSize, strCurRecord As String
+        Dim iOpenParenPos, iEndParenPos As Integer
         Dim straColumnDefinitions() As String
         Dim blnKeyExists As Boolean
 
@@ -193,13 +193,13 @@ Class Sync
                     End If
 
                     ' Get the data type keyword
-                    strColumnName = Mid(strCurRecord, 1, InStr(strCurRecord, TYPE_DEL) - 1)
+                    strTypeKeyword = Mid(strCurRecord, 1, InStr(strCurRecord, TYPE_DEL) - 1)
 
                     strPrimaryKey = Nothing
 
                     ' Perform datatype mapping and deal w/ field widths for text
                     ' fields
-                    Select Case strColumnName
+                    Select Case strTypeKeyword
                         Case "BYTE"
                             strDataType = "tinyint"
                         Case "INTEGER"
@@ -218,11 +218,11 @@ Class Sync
                             '* Data type is string, get its size
                             '*                                               **
                             '*-------------------------------------------------------------------*
-                            iSingleQuotePos = InStr(strFieldDesc, "(")
+                            iOpenParenPos = InStr(strFieldDesc, "(")
                             iEndParenPos = InStr(strFieldDesc, ")")
-                            If (iSingleQuotePos <> 0 And iEndParenPos <> 0) = True Then
-                                strFldSize = Mid(strFieldDesc, iSingleQuotePos + 1, _
-                                        iEndParenPos - iSingleQuotePos - 1)
+                            If (iOpenParenPos <> 0 And iEndParenPos <> 0) = True Then
+                                strFldSize = Mid(strFieldDesc, iOpenParenPos + 1, _
+                                        iEndParenPos - iOpenParenPos - 1)
                             End If
 
                             If strFldSize = Nothing Then
@@ -247,7 +247,7 @@ Class Sync
                                 End If
 
                                 ' Define this field as the primary key 
-                                strFieldDesc = Mid(strFieldDesc, 1, iSingleQuotePos - 1)
+                                strFieldDesc = Mid(strFieldDesc, 1, iOpenParenPos - 1)
 
                                 If strAutoIncr = "1" Then
                                     strDataType = "int"
@@ -259,7 +259,7 @@ Class Sync
                             Else
                                 ' Define this as a regular string field - trim off the field
                                 ' size specification
-                                strFieldDesc = Mid(strFieldDesc, 1, iSingleQuotePos - 1)
+                                strFieldDesc = Mid(strFieldDesc, 1, iOpenParenPos - 1)
 
                                 ' Create chars/text field depending on field length
                                 If CType(strFldSize, Double) > 255 Then
@@ -271,7 +271,7 @@ Class Sync
                         Case Else
                             strException = INVALID_DATABASE & ERR_DEL & _
                                 "Unsupported data type " & _
-                                strColumnName & "." & ERR_DEL & strFailedKey
+                                strTypeKeyword & "." & ERR_DEL & strFailedKey
                             Exit Sub
                     End Select
 
@@ -437,7 +437,7 @@ Class Sync
         strFailedKey = Nothing
 
         Dim cmd As System.Data.SqlServerCe.SqlCeCommand
-        Dim intRecordNumber As Integer
+        Dim intColumnNumber As Integer
         '*-------------------------------------------------------------------*
         '* Declarations for string delimiting               
         '*                                               **
@@ -547,17 +547,17 @@ Class Sync
                         '* don't match.  Get field order # to deal with this situation   **
                         '*                                               **
                         '*------------------------------------------------------------------------*
-                        For intRecordNumber = LBound(intOrderArr) To UBound(intOrderArr)
-                            If intArrIndex = Convert.ToSingle(intOrderArr(intRecordNumber)) Then
+                        For intColumnNumber = LBound(intOrderArr) To UBound(intOrderArr)
+                            If intArrIndex = Convert.ToSingle(intOrderArr(intColumnNumber)) Then
                                 Exit For
                             End If
-                        Next intRecordNumber
+                        Next intColumnNumber
 
                         '*-------------------------------------------------------------------*
                         '* Convert date to US format for use in SQL statements
                         '*                                               **
                         '*-------------------------------------------------------------------*
-                        If strColDataType(intRecordNumber) = "135" Then ' visDate
+                        If strColDataType(intColumnNumber) = "135" Then ' visDate
                             strCurField = Mid(strCurField, 5, 2) & "/" & Mid(strCurField, 7, 2) & "/" & _
                                 Mid(strCurField, 1, 4)
                         End If
@@ -565,59 +565,59 @@ Class Sync
                         ' Build the record array from the sent fields
                         ReDim Preserve strRecordArr(UBound(strColName) - 1)
                         '   Set element at ord(field) # to the current field
-                        strRecordArr(intRecordNumber) = strCurField
+                        strRecordArr(intColumnNumber) = strCurField
 
                         intArrIndex = intArrIndex + 1
                         ' Get record key value for where clause of update statement
-                        If strColName(intRecordNumber) = strKeyColumnName = True And strKeyValue = "" Then
+                        If strColName(intColumnNumber) = strKeyColumnName = True And strKeyValue = "" Then
                             strKeyValue = LibraryMaster.GenericFunctions.ConvertSingleQuote(strCurField)
                             strFailedKey = strCurField
                         End If
                     Next
 
                     ' Write the records to the cursor with the following loop
-                    '   Depending upon the variable intRecordNumber
-                    For intRecordNumber = LBound(strColName) To (UBound(strColName) - 1)
+                    '   Depending upon the variable intColumnNumber
+                    For intColumnNumber = LBound(strColName) To (UBound(strColName) - 1)
 
                         '*-------------------------------------------------------------------*
                         '* Get data type of this field in the table's structure           **
                         '*                                               **
                         '*-------------------------------------------------------------------*
-                        If strColName(intRecordNumber) = LibraryMaster.Database.MODIFIED_COL_NAME Then
+                        If strColName(intColumnNumber) = LibraryMaster.Database.MODIFIED_COL_NAME Then
                             strValueType = "N"
                             strCurFldValue = CType("0", Byte)
                         Else
-                            Select Case strColDataType(intRecordNumber)
+                            Select Case strColDataType(intColumnNumber)
                                 Case "17"     ' Byte
                                     strValueType = "N"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Byte)
+                                    strCurFldValue = CType(strRecordArr(intColumnNumber), Byte)
                                 Case "3"      ' Integer
                                     strValueType = "N"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Integer)
+                                    strCurFldValue = CType(strRecordArr(intColumnNumber), Integer)
                                 Case "11"     ' Boolean
                                     strValueType = "N"
                                     ' Mark this cell True or False
-                                    If strRecordArr(intRecordNumber) = "Y" Or _
-                                            strRecordArr(intRecordNumber) = "True" Then
+                                    If strRecordArr(intColumnNumber) = "Y" Or _
+                                            strRecordArr(intColumnNumber) = "True" Then
                                         strCurFldValue = CType("1", Byte)
-                                    ElseIf strRecordArr(intRecordNumber) = "N" Or _
-                                            strRecordArr(intRecordNumber) = "False" Then
+                                    ElseIf strRecordArr(intColumnNumber) = "N" Or _
+                                            strRecordArr(intColumnNumber) = "False" Then
                                         strCurFldValue = CType("0", Byte)
                                     Else
-                                        strCurFldValue = CType(strRecordArr(intRecordNumber), Byte)
+                                        strCurFldValue = CType(strRecordArr(intColumnNumber), Byte)
                                     End If
                                 Case "4"      ' Single
                                     strValueType = "N"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Double)
+                                    strCurFldValue = CType(strRecordArr(intColumnNumber), Double)
                                 Case "5"      ' Double
                                     strValueType = "N"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Double)
+                                    strCurFldValue = CType(strRecordArr(intColumnNumber), Double)
                                 Case "135"    ' Date
                                     strValueType = "S"
-                                    strCurFldValue = CType(strRecordArr(intRecordNumber), Date)
+                                    strCurFldValue = CType(strRecordArr(intColumnNumber), Date)
                                 Case "130"    ' String
                                     strValueType = "S"
-                                    strCurFldValue = strRecordArr(intRecordNumber)
+                                    strCurFldValue = strRecordArr(intColumnNumber)
                             End Select
                         End If
 
@@ -632,7 +632,7 @@ Class Sync
                         End If
 
                         ' Create field list
-                        strDelimField = strDelimField & strDelimiter & strColName(intRecordNumber)
+                        strDelimField = strDelimField & strDelimiter & strColName(intColumnNumber)
 
                         '*-------------------------------------------------------------------*
                         '* If string or date, add delimiters for the value list
@@ -649,7 +649,7 @@ Class Sync
                         strDelimValue = strDelimValue & strDelimiter & strQuote & strCurFldValue & strQuote
 
                         ' Update string for failed inserts
-                        strUPDATESQL = strUPDATESQL & strDelimiter & strColName(intRecordNumber) & "=" & strQuote & strCurFldValue & strQuote
+                        strUPDATESQL = strUPDATESQL & strDelimiter & strColName(intColumnNumber) & "=" & strQuote & strCurFldValue & strQuote
                     Next
 
                     '*-------------------------------------------------------------------*
@@ -842,7 +842,7 @@ Class Sync
         Dim intRecordCounter As Integer
         Dim rdrSourceCursor As System.Data.SqlServerCe.SqlCeDataReader
         Dim intArrIndex As Integer ' Used as an array subscript
-        Dim strField, strRec, strCurFldValue As String
+        Dim strField, strRec, strKeyValue As String
 
         Try
             '*-------------------------------------------------------------------*
@@ -921,8 +921,8 @@ Class Sync
                         '* Set the strFailedKey variable, which names the key that causes
                         '* an error - used in the outer calling function
                         '*-------------------------------------------------------------------*
-                        If strColName(intArrIndex) = strKeyColumnName = True And strCurFldValue = "" Then
-                            strCurFldValue = strField
+                        If strColName(intArrIndex) = strKeyColumnName = True And strKeyValue = "" Then
+                            strKeyValue = strField
                             strFailedKey = strField
                         End If
                     End If
@@ -985,7 +985,7 @@ Class Sync
 
         Dim cmd As System.Data.SqlServerCe.SqlCeCommand
         Dim strSQL As String
-        Dim rdrTableSchema As System.Data.SqlServerCe.SqlCeDataReader
+        Dim rdrModifiedRecords As System.Data.SqlServerCe.SqlCeDataReader
         Dim cmdUpdateCommand As System.Data.SqlServerCe.SqlCeCommand
         Dim intRecordCounter As Integer
 
@@ -1014,23 +1014,23 @@ Class Sync
                      " ASC"
 
             cmd = New System.Data.SqlServerCe.SqlCeCommand(strSQL, LibraryMaster.Database.dbConnection)
-            rdrTableSchema = cmd.ExecuteReader
+            rdrModifiedRecords = cmd.ExecuteReader
 
-            While rdrTableSchema.Read()
+            While rdrModifiedRecords.Read()
                 If intRecordCounter >= intLimit And intLimit <> 0 Then Exit While
 
-                strFailedKey = CType(rdrTableSchema.Item(strKeyColumnName), String)
+                strFailedKey = CType(rdrModifiedRecords.Item(strKeyColumnName), String)
                 ' Reset the modified bit to 0 (for false)
                 cmdUpdateCommand = LibraryMaster.Database.dbConnection.CreateCommand
                 cmdUpdateCommand.CommandText = "UPDATE " & strTableName & " SET " & _
                         LibraryMaster.Database.MODIFIED_COL_NAME & "=0" & " WHERE " & strKeyColumnName & _
                         "=@KeyValue"
-                cmdUpdateCommand.Parameters.AddWithValue("@KeyValue", rdrTableSchema.Item(strKeyColumnName))
+                cmdUpdateCommand.Parameters.AddWithValue("@KeyValue", rdrModifiedRecords.Item(strKeyColumnName))
                 cmdUpdateCommand.ExecuteNonQuery()
 
                 intRecordCounter = intRecordCounter + 1
             End While
-            rdrTableSchema.Close()
+            rdrModifiedRecords.Close()
 
             intRecordsCleared = intRecordCounter
         Catch ex As Exception

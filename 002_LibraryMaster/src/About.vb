@@ -24,13 +24,13 @@ Public Class About
         End Set
     End Property
 
-    Private strAppLogo As Drawing.Image
+    Private imgAppLogo As Drawing.Image
     Public Property AppLogo() As System.Drawing.Image
         Get
-            AppLogo = strAppLogo
+            AppLogo = imgAppLogo
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            strAppLogo = Value
+            imgAppLogo = Value
         End Set
     End Property
 
@@ -103,7 +103,7 @@ Public Class About
         Me.Text = "About " & strAppName
         LoadAbout()
 
-        picLogo.Image = strAppLogo
+        picLogo.Image = imgAppLogo
 
         ' Trim of Nothing gives "", so an unset property also takes the blank branch.
         If Trim(strAppVersion) = "" Then

@@ -233,7 +233,7 @@ Public Class FastLookup
     Private myTextBox As System.Windows.Forms.TextBox
     Private aboutFrm As New About
     Private strAppName As String
-    Private strAppLogo As System.Drawing.Image
+    Private imgAppLogo As System.Drawing.Image
     Private strAppVersion As String
     Private strAppExecutable As String
     Private strAppCopyright As String
@@ -250,10 +250,10 @@ Public Class FastLookup
 
     Property AppLogo() As System.Drawing.Image
         Get
-            Return strAppLogo
+            Return imgAppLogo
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            strAppLogo = Value
+            imgAppLogo = Value
         End Set
     End Property
 
@@ -583,7 +583,7 @@ Public Class FastLookup
 
         With aboutFrm
             .AppName = strAppName
-            .AppLogo = strAppLogo
+            .AppLogo = imgAppLogo
             .AppVersion = strAppVersion
             .AppExecutable = strAppExecutable
         End With

@@ -60,7 +60,7 @@ Public Class Grid
     ''' </summary>
     Public Shared Function GetLongestField(ByVal dg As DataGrid, ByVal ds As DataSet, ByVal tableName As String, ByVal columnName As String) As Integer
         Dim maxWidth As Integer
-        Dim due As Integer
+        Dim paddingWidth As Integer
         Dim loopNdx, columnWidth, rowCount As Integer
         Dim aString As String
         Dim aGraphics As Drawing.Graphics
@@ -73,7 +73,7 @@ Public Class Grid
         aGraphics = dg.CreateGraphics()
         ' E.g. a widest text of 61.3 px becomes 62, and two spaces measuring 5.5 px become 6,
         ' giving 68.
-        due = Math.Ceiling(aGraphics.MeasureString("  ", dg.Font).Width)
+        paddingWidth = Math.Ceiling(aGraphics.MeasureString("  ", dg.Font).Width)
 
         For loopNdx = 0 To rowCount - 1
             aString = ds.Tables(tableName).Rows(loopNdx).Item(columnName).ToString()
@@ -84,7 +84,7 @@ Public Class Grid
         Next
 
         aGraphics.Dispose()
-        GetLongestField = maxWidth + due
+        GetLongestField = maxWidth + paddingWidth
     End Function
     ''' <summary>
     ''' Replaces all table styles with one mapped to strMappingName, sizes each column to its
@@ -98,11 +98,11 @@ Public Class Grid
         Dim myDataGridTableStyle As DataGridTableStyle
         Dim orinColumnsWidth As Integer
         Dim orinGridWidth As Integer
-        Dim orinHScrollBarHeight As Integer
+        Dim orinVScrollBarWidth As Integer
         Dim gridWidth As Integer
         orinColumnWidth = 0
         myDataGridTableStyle = New DataGridTableStyle()
-        orinHScrollBarHeight = 0
+        orinVScrollBarWidth = 0
         orinColumnsWidth = 0
         orinGridWidth = 0
         ' Set each DataGridTableStyle
@@ -120,11 +120,11 @@ Public Class Grid
             orinColumnsWidth = orinColumnsWidth + orinColumnWidth
         Next
 
-        orinHScrollBarHeight = GetVScrollBarWidth(dg)
+        orinVScrollBarWidth = GetVScrollBarWidth(dg)
         orinGridWidth = dg.ClientSize.Width
         ' Usable width leaves out the visible vertical scrollbar and 4 px. E.g. a client width of
         ' 240 with a 13 px bar gives 223, so columns totalling 180 widen the last column by 43.
-        gridWidth = orinGridWidth - orinHScrollBarHeight - 4
+        gridWidth = orinGridWidth - orinVScrollBarWidth - 4
         If orinColumnsWidth < gridWidth Then
             With dg.TableStyles.Item(strMappingName).GridColumnStyles(numCols - 1)
                 .Width = .Width + (gridWidth - orinColumnsWidth)

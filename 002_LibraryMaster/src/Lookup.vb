@@ -62,7 +62,7 @@ Public Class Lookup
     Private aboutFrm As New About
 
     Private strAppName As String
-    Private strAppLogo As Drawing.Image
+    Private imgAppLogo As Drawing.Image
     Private strAppVersion As String
     Private strAppExecutable As String
     Private strAppCopyright As String
@@ -257,10 +257,10 @@ Public Class Lookup
 
     Public Property AppLogo() As Drawing.Image
         Get
-            Return strAppLogo
+            Return imgAppLogo
         End Get
         Set(ByVal Value As Drawing.Image)
-            strAppLogo = Value
+            imgAppLogo = Value
         End Set
     End Property
 

@@ -66,7 +66,7 @@ Public Class PageLookup
     'About variables
     Private aboutFrm As New About
     Private strAppName As String
-    Private strAppLogo As Image
+    Private imgAppLogo As Image
     Private strAppVersion As String
     Private strAppExecutable As String
     Private strAppCopyright As String
@@ -267,10 +267,10 @@ Public Class PageLookup
 
     Public Property AppLogo() As Image
         Get
-            Return strAppLogo
+            Return imgAppLogo
         End Get
         Set(ByVal Value As Image)
-            strAppLogo = Value
+            imgAppLogo = Value
         End Set
     End Property
 
@@ -437,7 +437,7 @@ Public Class PageLookup
         Dim intRowEnd As Integer = 0
         Dim intCtr As Integer
         Dim intWidth As Integer
-        Dim mainForm As Graphics = grdLookup.CreateGraphics
+        Dim objGraphics As Graphics = grdLookup.CreateGraphics
         Dim sizeF As SizeF
 
         'Clear the maximum column sizes
@@ -524,7 +524,7 @@ Public Class PageLookup
             If GrdHiddenColumn <> "0" Then
                 ' The width follows the longest value on this page by character count, measured in
                 ' the grid font, with "##" added as padding.
-                sizeF = mainForm.MeasureString(strMaxValue1 & "##", grdLookup.Font)
+                sizeF = objGraphics.MeasureString(strMaxValue1 & "##", grdLookup.Font)
 
                 m_ColumnStyle1.Width = Convert.ToInt32(Math.Ceiling(sizeF.Width))
             End If
@@ -532,7 +532,7 @@ Public Class PageLookup
 
         If strDbColumnNames(1) <> Nothing Then
             If GrdHiddenColumn <> "1" Then
-                sizeF = mainForm.MeasureString(strMaxValue2 & "##", grdLookup.Font)
+                sizeF = objGraphics.MeasureString(strMaxValue2 & "##", grdLookup.Font)
 
                 m_ColumnStyle2.Width = Convert.ToInt32(Math.Ceiling(sizeF.Width))
             End If
@@ -540,7 +540,7 @@ Public Class PageLookup
 
         If strDbColumnNames(2) <> Nothing Then
             If GrdHiddenColumn <> "2" Then
-                sizeF = mainForm.MeasureString(strMaxValue3 & "##", grdLookup.Font)
+                sizeF = objGraphics.MeasureString(strMaxValue3 & "##", grdLookup.Font)
 
                 m_ColumnStyle3.Width = Convert.ToInt32(Math.Ceiling(sizeF.Width))
             End If
@@ -548,12 +548,12 @@ Public Class PageLookup
 
         If strDbColumnNames(3) <> Nothing Then
             If GrdHiddenColumn <> "3" Then
-                sizeF = mainForm.MeasureString(strMaxValue4 & "##", grdLookup.Font)
+                sizeF = objGraphics.MeasureString(strMaxValue4 & "##", grdLookup.Font)
 
                 m_ColumnStyle4.Width = Convert.ToInt32(Math.Ceiling(sizeF.Width))
             End If
         End If
-        mainForm.Dispose()
+        objGraphics.Dispose()
 
         '************************************************************************
         'Finally: Populate the data
@@ -671,7 +671,7 @@ Public Class PageLookup
             'Set the 'About' properties
             With aboutFrm
                 .AppName = strAppName
-                .AppLogo = strAppLogo
+                .AppLogo = imgAppLogo
                 .AppVersion = strAppVersion
                 .AppExecutable = strAppExecutable
             End With

@@ -45,13 +45,13 @@ Public Class Sync
         End Set
     End Property
     ''' <summary>The Application Logo</summary>
-    Private strAppLogo As Image
+    Private imgAppLogo As Image
     Public Property AppLogo() As Image 'Logo
         Get
-            Return strAppLogo
+            Return imgAppLogo
         End Get
         Set(ByVal Value As Image)
-            strAppLogo = Value
+            imgAppLogo = Value
         End Set
     End Property
     ''' <summary>The Application's Version</summary>
@@ -194,7 +194,7 @@ Public Class Sync
             ' the message and hides the form, and Finally closes the reader.
             rd.Read()
 
-            strOptDfltSyncOption = CInt(rd("SyncOption"))
+            intOptDfltSyncOption = CInt(rd("SyncOption"))
 
         Catch exc As Exception
             MsgBox("Unable to access Sync Options table.", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical)
@@ -221,7 +221,7 @@ Public Class Sync
         strNoSync = "This sync option will not synchronize " & strAppName & " data."
 
         'set default
-        Select Case strOptDfltSyncOption
+        Select Case intOptDfltSyncOption
             ' The values 0 to 3 match the click handlers and the stored column. Any other value
             ' leaves no option checked and the description blank.
             Case 0 'fullsync
@@ -248,7 +248,7 @@ Public Class Sync
         'setup about form
         With aboutFrm
             .AppName = strAppName
-            .AppLogo = strAppLogo
+            .AppLogo = imgAppLogo
             .AppVersion = strAppVersion
             .AppExecutable = strAppExecutable
         End With
@@ -263,12 +263,12 @@ Public Class Sync
     ''' </summary>
     Private Sub rbtFullSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbtFullSync.Click
         lblDescription.Text = strFullSync
-        strOptDfltSyncOption = 0
+        intOptDfltSyncOption = 0
     End Sub
 
     Private Sub rbtPDAUpdates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbtPDAUpdates.Click
         lblDescription.Text = strPalmSync
-        strOptDfltSyncOption = 1
+        intOptDfltSyncOption = 1
     End Sub
 
     Private Sub rbtMAS90Updates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbtMAS90Updates.Click
@@ -276,12 +276,12 @@ Public Class Sync
         ' device.
         MsgBox("This sync option will erase all " & strAppName & " entries made on the Pocket PC.", MsgBoxStyle.OKOnly + MsgBoxStyle.Information)
         lblDescription.Text = strMAS90Sync
-        strOptDfltSyncOption = 2
+        intOptDfltSyncOption = 2
     End Sub
 
     Private Sub rbtNoSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbtNoSync.Click
         lblDescription.Text = strNoSync
-        strOptDfltSyncOption = 3
+        intOptDfltSyncOption = 3
     End Sub
 
     Private Sub btnAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAccept.Click
@@ -292,7 +292,7 @@ Public Class Sync
             appCmd.CommandText = "UPDATE SyncOptions_HTLM SET SyncOption = ?  WHERE AAAAAAAAAA=?"
             ' The parameters must be added in the same order as the ? markers: option first, then
             ' key. The value is stored as a single character, "0" to "3".
-            appCmd.Parameters.Add(New SqlCeParameter("SyncOption", CStr(strOptDfltSyncOption)))
+            appCmd.Parameters.Add(New SqlCeParameter("SyncOption", CStr(intOptDfltSyncOption)))
             appCmd.Parameters.Add(New SqlCeParameter("AAAAAAAAAA", strCompanyCode & strModCreatorCode))
             ' If the row does not exist, zero rows are updated and no error is raised.
             appCmd.ExecuteNonQuery()
@@ -332,7 +332,7 @@ Public Class Sync
     Private objReg As New DeviceRegistry()
 
     ' Set to Vars
-    Private strOptDfltSyncOption As Integer 'Current (default) Sync option
+    Private intOptDfltSyncOption As Integer 'Current (default) Sync option
     ' Sync Before Option Vars - Dim Removed & Set to Form Level Vars 12/29/01
     Private strFullSync As String 'Full Sync
     Private strMAS90Sync As String 'MAS90 to Pocket PC, erases all Pocket PC entries

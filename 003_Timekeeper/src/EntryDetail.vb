@@ -964,16 +964,16 @@ Public Class EntryDetail
         End If
     End Sub
     Private Sub txtUnits_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUnits.LostFocus
-        Dim strUnits As String
+        Dim strRate As String
 
         gdblUnits = Val(txtUnits.Text)
         ' Digit grouping is off so Val can read the text back later. Val stops at a comma, so
         ' "1,234.00" would read as 1.
         txtUnits.Text = FormatNumber(gdblUnits, 2, TriState.True, TriState.False, TriState.False)
-        strUnits = txtRate.Text
+        strRate = txtRate.Text
         ' The amount is recomputed only when the rate text is numeric.
-        If IsNumeric(strUnits) Then
-            gdblAmount = Val(strUnits) * gdblUnits
+        If IsNumeric(strRate) Then
+            gdblAmount = Val(strRate) * gdblUnits
             txtAmount.Text = FormatNumber(gdblAmount, 2, TriState.True, TriState.False, TriState.False)
         End If
     End Sub

@@ -392,16 +392,16 @@ Public Class EntryList
         Dim strSql As String = "SELECT * FROM Company_HTLM ORDER BY CompanyCode"
         Dim sqlcmd As SqlCeCommand = New SqlCeCommand(strSql, dbConnection)
         Dim sqldr As SqlCeDataReader = sqlcmd.ExecuteReader()
-        Dim sqldr3 As SqlCeDataReader = Nothing
+        Dim sqldrOptions As SqlCeDataReader = Nothing
         Dim intTotalCompanies As Integer = 0
         Do While sqldr.Read
             Try
                 'Make sure that it is a company table
-                Dim strSql3 As String = "SELECT * FROM " & sqldr("CompanyCode") & "_Options_TmKp"
-                Dim sqlcmd3 As SqlCeCommand = New SqlCeCommand(strSql3, dbConnection)
-                sqldr3 = sqlcmd3.ExecuteReader()
-                sqldr3.Read()
-                sqldr3.Close()
+                Dim strSqlOptions As String = "SELECT * FROM " & sqldr("CompanyCode") & "_Options_TmKp"
+                Dim sqlcmdOptions As SqlCeCommand = New SqlCeCommand(strSqlOptions, dbConnection)
+                sqldrOptions = sqlcmdOptions.ExecuteReader()
+                sqldrOptions.Read()
+                sqldrOptions.Close()
                 ReDim Preserve strCompaniesArr(intTotalCompanies)
                 strCompaniesArr(intTotalCompanies) = sqldr("CompanyCode")
                 intTotalCompanies += 1
@@ -426,8 +426,8 @@ Public Class EntryList
             End Try
         Loop
         sqldr.Close()
-        If sqldr3 IsNot Nothing Then
-            sqldr3.Close()
+        If sqldrOptions IsNot Nothing Then
+            sqldrOptions.Close()
         End If
 
         If intTotalCompanies = 0 Then

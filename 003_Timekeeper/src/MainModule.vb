@@ -163,16 +163,16 @@ Module MainModule
         Catch ex As Exception
             Try
                 'CREATE the table.
-                Dim cmd1 As SqlCeCommand
-                cmd1 = Database.dbConnection.CreateCommand
+                Dim cmdCreate As SqlCeCommand
+                cmdCreate = Database.dbConnection.CreateCommand
                 ' Column sizes must match the parameter sizes below: 10, 15 and 24.
-                cmd1.CommandText = "CREATE TABLE " & TBL_USER & " (" _
+                cmdCreate.CommandText = "CREATE TABLE " & TBL_USER & " (" _
                     & "AAAAAAAAAA nvarchar(10) PRIMARY KEY" _
                     & ", RemoteUser nvarchar(15)" _
                     & ", Password nvarchar(24) " _
                     & ",NewRemoteUser nvarchar(15)" _
                     & ", NewRemoteUserPassword nvarchar(24))"
-                cmd1.ExecuteNonQuery()
+                cmdCreate.ExecuteNonQuery()
                 'Create Cmd object
                 Dim cmd As SqlCeCommand
                 Dim strSql As String
