@@ -1422,35 +1422,35 @@ Class Sync
         Try
             Select Case UCase(theFunction)
                 Case "SYNCINIT"
-                    InitSync(CType(aParam(0), String), _
+                    InitSync(aParam(0), _
                             aParam(1))
                 Case "ENDSYNC"
                     EndSync(CType(aParam(0), Integer), _
-                            CType(aParam(1), String))
+                            aParam(1))
                 Case "CREATETABLE"
-                    CreateTable(CType(aParam(0), String), _
-                            CType(aParam(1), String), _
-                            CType(aParam(2), String))
+                    CreateTable(aParam(0), _
+                            aParam(1), _
+                            aParam(2))
                 Case "DELETETABLE"
-                    DeleteTable(CType(aParam(0), String))
+                    DeleteTable(aParam(0))
                 Case "CLEARMODIFIEDBITS"
-                    ClearModifiedBits(CType(aParam(0), String), _
+                    ClearModifiedBits(aParam(0), _
                             CType(aParam(1), Integer), _
                             aParam(2))
                 Case "DELETERECORDS"
-                    DeleteRecords(CType(aParam(0), String), _
-                            CType(aParam(1), String))
+                    DeleteRecords(aParam(0), _
+                            aParam(1))
                 Case "GETMODIFIEDRECORDS"
-                    GetModifiedRecords(CType(aParam(0), String), _
+                    GetModifiedRecords(aParam(0), _
                             aParam(1), aParam(2))
                 Case "READRECORDS"
-                    ReadRecords(CType(aParam(0), String), _
-                            CType(aParam(1), String), _
+                    ReadRecords(aParam(0), _
+                            aParam(1), _
                             aParam(2))
                 Case "WRITERECORDS"
-                    WriteRecords(CType(aParam(0), String), _
-                            CType(aParam(1), String), _
-                            CType(aParam(2), String), _
+                    WriteRecords(aParam(0), _
+                            aParam(1), _
+                            aParam(2), _
                             CType(aParam(3), Integer), _
                             aParam(4))
             End Select

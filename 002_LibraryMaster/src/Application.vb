@@ -15,7 +15,7 @@ Public Class [Application]
         Dim strPartialProcessString As String
 
         ' Validate that executable exists
-        If System.IO.File.Exists(strAppExecutable) = 0 Then
+        If Not System.IO.File.Exists(strAppExecutable) Then
             IsApplicationRunning = "-1"
             Exit Function
         End If

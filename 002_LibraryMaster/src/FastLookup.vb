@@ -297,7 +297,7 @@ Public Class FastLookup
         Dim arr() As String
 
         ' Split the column list
-        arr = (strGrdSortByColumns.Split(CType(";", Char)))
+        arr = strGrdSortByColumns.Split(";"c)
         ' Clear the Combobox
         cboSortBy.Items.Clear()
         ' GrdSortByColumns reads "Label:column;Label:column". For example, "Name:col_a;Code:col_b"

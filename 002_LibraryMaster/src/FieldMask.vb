@@ -250,7 +250,7 @@ ErrHandler:
                 If intDec > 0 Then
                     intPart = CDbl(Mid(CStr(fraction), intDec)) * 60
                 End If
-                fraction = System.Convert.ToDouble(System.Math.Round(intPart))
+                fraction = System.Math.Round(intPart)
             End If
             If intColon > 0 Then
                 ' Invalid # of units

@@ -65,7 +65,6 @@ Public Class GenericFunctions
     Public Shared Sub BubbleSort(ByVal strArray() As String)
         ' Bubble sort the array.
         Dim topNdx As Integer      ' upper bound of compare.
-        Dim testNdx As Integer     ' lower compare element.
         Dim compareNdx As Integer  ' upper compare element.
         Dim switchFlag As Boolean  ' indicates if swap was made.
         Dim strTemp As String     ' temp storage.

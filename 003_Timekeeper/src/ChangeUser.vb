@@ -239,9 +239,7 @@ Public Class ChangeUser
         Catch ex As Exception
 
         End Try
-        Dim strDescription As String
-        strDescription = "The information entered will be used in the next full sync or ""TK Updates MAS 90/MAS 200 sync""."
-        lblDescription.Text = strDescription
+        lblDescription.Text = "The information entered will be used in the next full sync or ""TK Updates MAS 90/MAS 200 sync""."
         LoadChangeUser()
     End Sub
 

@@ -1054,7 +1054,7 @@ Public Class EntryDetail
             Dim strTitle As String = "Delete Entry"
 
             intAnswer = MsgBox(strMessage, Style, strTitle)
-            If CInt(intAnswer) = MsgBoxResult.Yes Then
+            If intAnswer = MsgBoxResult.Yes Then
                 'Delete record
                 objCommand = Database.dbConnection.CreateCommand
                 objCommand.CommandText = "DELETE FROM " & EntryList.gstrCompany & "_Detail_TmKp WHERE " & EntryList.gstrDtlTblKeyColumn & "=" & gintEntryID

@@ -231,7 +231,7 @@ Public Class EntryList
         sqldtr = sqlcmd.ExecuteReader()
         sqldtr.Read()
         With frmEntryDtl
-            .gintEntryID = (sqldtr("AAAAAAAAAAAAAAAAAAAAAAAAAAAAAA"))
+            .gintEntryID = sqldtr("AAAAAAAAAAAAAAAAAAAAAAAAAAAAAA")
             .gstrCustomer = sqldtr("CustomerCode")
             .gstrProject = sqldtr("ProjectCode")
             .gstrActivity = sqldtr("ActivityCode")

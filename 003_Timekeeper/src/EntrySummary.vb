@@ -142,7 +142,7 @@ Partial Public Class EntrySummary
         End Try
         ' Two decimals, with a leading zero, a minus sign rather than parentheses for negatives,
         ' and no digit grouping. For example, 1234.5 shows as 1234.50 and -3 shows as -3.00.
-        Me.lblExpenseAmtValue.Text = FormatNumber(CStr(strAmountEntered), 2, TriState.True, TriState.False, TriState.False)
+        Me.lblExpenseAmtValue.Text = FormatNumber(strAmountEntered, 2, TriState.True, TriState.False, TriState.False)
 
         strReimbursableAmt = "0"
         ' Reimbursable total is the subset of expense rows flagged 'Y', so it is never more than
@@ -157,7 +157,7 @@ Partial Public Class EntrySummary
         Catch exp As Exception
             sSqldrReimbursableAmount.Close()
         End Try
-        Me.lblReimbursableValue.Text = FormatNumber(CStr(strReimbursableAmt), 2, TriState.True, TriState.False, TriState.False)
+        Me.lblReimbursableValue.Text = FormatNumber(strReimbursableAmt, 2, TriState.True, TriState.False, TriState.False)
     End Sub
 
     Private Sub EntrySummary_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
