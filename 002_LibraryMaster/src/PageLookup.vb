@@ -33,7 +33,7 @@ Public Class PageLookup
     Private m_MainArrayList As ArrayList = Nothing
 
     'Database search variables
-    Private strDbColumnNames(NUM_OF_COLUMNS) As String                       'Columns to be selected
+    Private strDbColumnNames(NUM_OF_COLUMNS) As String          'Columns to be selected
     Private strDbSortByColumnName As String                     'Column by which the data will be sorted
     Private strDbWhereClause As String                          'Where clause for all sql q-criteria
     Private strDbSortOrder As String                            'If sort order is Ascending or Descending ?
